@@ -1698,7 +1698,7 @@ Partial Public Module mdlMain
     ''' <param name="pstrParam">メッセージ埋込値（不要な場合はNothing）</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function OutputMESSAGE(ByVal pintMsgSeq As Integer, ByVal pstrParam() As String) As Integer
+    Public Function OutputMESSAGE(ByVal pintMsgSeq As Integer, ByVal ParamArray pstrParam() As String) As Integer
         Dim dbTbl As DataTable = New DataTable
         Dim ret As Boolean = True
 
