@@ -1,0 +1,136 @@
+' Test helper: runs the program's forms on one UI thread, answers its message boxes and dialogs as a
+' user would, and gives each test a fresh copy of the shipped database and INI file.
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module Ui
+    Private host As Control
+    Private ReadOnly answers As New Queue(Of String)
+    Private ReadOnly handlers As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
+    Private ReadOnly seen As New HashSet(Of Form)
+    ''' <summary>The texts of the message boxes shown since the last Fresh.</summary>
+    Public ReadOnly Shown As New List(Of String)
+    Public ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>Runs body on the UI thread with a fresh database and INI; message boxes with no
+    ''' answer queued are closed with their first button.</summary>
+    Public Sub Run(body As Action)
+        If host Is Nothing Then Start()
+        Dim err As Exception = Nothing
+        host.Invoke(New MethodInvoker(Sub()
+                                          Try
+                                              Fresh()
+                                              body()
+                                          Catch ex As Exception
+                                              err = ex
+                                          Finally
+                                              For Each f In Application.OpenForms.Cast(Of Form).ToList()
+                                                  f.Dispose()
+                                              Next
+                                          End Try
+                                      End Sub))
+        If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
+    End Sub
+
+    Private Sub Start()
+        Dim ready As New ManualResetEvent(False)
+        Dim t As New Thread(Sub()
+                                host = New Control
+                                host.CreateControl()
+                                Dim timer As New Windows.Forms.Timer With {.Interval = 100}
+                                AddHandler timer.Tick, AddressOf Tick
+                                timer.Start()
+                                ready.Set()
+                                Application.Run()
+                            End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        ready.WaitOne()
+    End Sub
+
+    Private Sub Fresh()
+        answers.Clear() : handlers.Clear() : Shown.Clear()
+        MDB_Disconnect()
+        g_MdbPath = Dir.TrimEnd("/"c) & g_MdbFileName
+        For Each f In {"Database/quameNia_ACS.Database", "quameNia_ACS.INI"}
+            If Not File.Exists(Dir & f & ".orig") Then File.Copy(Dir & f, Dir & f & ".orig")
+            File.Copy(Dir & f & ".orig", Dir & f, True)
+        Next
+        MDB_Connect(g_MdbPath)
+    End Sub
+
+    ''' <summary>Answers the next message boxes with these buttons ("Yes", "No", "OK").</summary>
+    Public Sub Answer(ParamArray buttons As String())
+        For Each b In buttons
+            answers.Enqueue(b)
+        Next
+    End Sub
+
+    ''' <summary>Runs act on the next open form of type T, inside the modal loop that shows it.</summary>
+    Public Sub OnForm(Of T As Form)(act As Action(Of T))
+        handlers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+                     Function(f) TypeOf f Is T AndAlso f.Visible, Sub(f) act(CType(f, T))))
+    End Sub
+
+    ''' <summary>Answers the next file or folder dialog with path (Nothing cancels it).</summary>
+    Public Sub FileAnswer(path As String)
+        handlers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+                     Function(f) TypeOf Owner(f) Is FileDialog OrElse TypeOf Owner(f) Is FolderBrowserDialog,
+                     Sub(f)
+                         Dim d = Owner(f)
+                         If path Is Nothing Then
+                             f.DialogResult = DialogResult.Cancel
+                         ElseIf TypeOf d Is FileDialog Then
+                             CType(Field(d, "fileNameComboBox"), Control).Text = path
+                             CType(Field(d, "openSaveButton"), Button).PerformClick()
+                         Else
+                             CType(d, FolderBrowserDialog).SelectedPath = path
+                             f.DialogResult = DialogResult.OK
+                         End If
+                     End Sub))
+    End Sub
+
+    ''' <summary>The common dialog that a dialog form shows, or Nothing.</summary>
+    Public Function Owner(f As Form) As Object
+        Dim fi = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(fi Is Nothing, Nothing, fi.GetValue(f))
+    End Function
+
+    Private Function Field(o As Object, name As String) As Object
+        Return GetType(FileDialog).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    ''' <summary>Lets the UI thread process its queued events (timers, posted clicks) for ms milliseconds.</summary>
+    Public Sub Pump(ms As Integer)
+        Dim until = Now.AddMilliseconds(ms)
+        Do While Now < until
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+    End Sub
+
+    Private Sub Tick(sender As Object, e As EventArgs)
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            If seen.Contains(f) OrElse f.IsDisposed Then Continue For
+            If Environment.GetEnvironmentVariable("UI_TRACE") IsNot Nothing Then Console.Error.WriteLine("form: " & f.GetType().FullName & " " & f.Text)
+            If f.GetType().Name = "MessageBoxForm" Then
+                seen.Add(f)
+                Shown.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Dim buttons = f.Controls.OfType(Of Button)().ToList()
+                Dim want = If(answers.Count > 0, answers.Dequeue(), buttons(0).Text)
+                buttons.First(Function(b) b.Text = want).PerformClick()
+                Continue For
+            End If
+            Dim h = handlers.FirstOrDefault(Function(x) x.Key(f))
+            If h.Value Is Nothing Then Continue For
+            seen.Add(f)
+            handlers.Remove(h)
+            ' posted, so that a dialog the action opens gets this timer's ticks in its own loop
+            host.BeginInvoke(New MethodInvoker(Sub() h.Value.Invoke(f)))
+        Next
+    End Sub
+End Module
