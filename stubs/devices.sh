@@ -2,7 +2,9 @@
 # Stand-ins for the program's two devices: the door lock on the serial line and the USB card reader.
 #   devices.sh start                  socat pty pair (one end linked at /dev/ttyUSB0) and the door-lock
 #                                     stand-in (stubs/DoorLock, built if needed) on the other end, in the
-#                                     background; prints the LD_PRELOAD to run the program with
+#                                     background; prints the LD_PRELOAD to run the program with. It also
+#                                     makes sure CUPS runs with a default PDF printer (cups-pdf, files
+#                                     in ~/PDF), which the program prints on
 #   devices.sh stop                   stops both
 #   devices.sh touch <16-hex-id>      touches a card on the lock
 #   devices.sh card <16-hex-id>|off   puts a card on the USB reader / takes it off
@@ -32,6 +34,8 @@ start)
     mkdir -p "$DOORLOCK_DIR" "$EXEDIR"
     [ "$LOCK" -nt "$STUBS/DoorLock/DoorLock.vb" ] || dotnet build -nologo -v q "$STUBS/DoorLock/DoorLock.vbproj" >&2
     [ -f "$EXEDIR/libptymodem.so" ] || make -s -C "$STUBS/native" OUT="$EXEDIR"
+    pgrep -x cupsd >/dev/null || cupsd
+    lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd && lpoptions -d PDF >/dev/null; }
     rm -f "$PORT" "$DOORLOCK_DIR/pty"
     socat pty,raw,echo=0,link="$PORT" pty,raw,echo=0,link="$DOORLOCK_DIR/pty" >"$DOORLOCK_DIR/socat.log" 2>&1 &
     echo $! >"$DOORLOCK_DIR/socat.pid"
@@ -45,5 +49,5 @@ touch) mono "$LOCK" touch "$2" ;;
 card)
     if [ "$2" = off ]; then rm -f "$CARD"; else echo "$2" >"$CARD"; fi ;;
 preload) echo "LD_PRELOAD=$EXEDIR/libptymodem.so" ;;
-*) sed -n '2,14p' "$0"; exit 2 ;;
+*) sed -n '2,16p' "$0"; exit 2 ;;
 esac

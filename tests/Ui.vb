@@ -20,7 +20,8 @@ Public Module Ui
     Public Sub Run(body As Action)
         If host Is Nothing Then Start()
         Dim err As Exception = Nothing
-        host.Invoke(New MethodInvoker(Sub()
+        Dim done As New ManualResetEvent(False)
+        host.BeginInvoke(New MethodInvoker(Sub()
                                           Try
                                               Fresh()
                                               body()
@@ -30,8 +31,10 @@ Public Module Ui
                                               For Each f In Application.OpenForms.Cast(Of Form).ToList()
                                                   f.Dispose()
                                               Next
+                                              done.Set()
                                           End Try
                                       End Sub))
+        If Not done.WaitOne(180000) Then Throw New TimeoutException("the program did not finish: " & String.Join(" / ", Shown))
         If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
     End Sub
 
@@ -61,6 +64,30 @@ Public Module Ui
             File.Copy(Dir & f & ".orig", Dir & f, True)
         Next
         MDB_Connect(g_MdbPath)
+    End Sub
+
+    ''' <summary>Logs in through frmLogin as the first administrator (1/1) and runs act on the main
+    ''' window it opens, inside that window's modal loop; then ends the program with 終了's Yes.</summary>
+    Public Sub LoggedIn(act As Action(Of frmMain))
+        Dim err As Exception = Nothing
+        Run(Sub()
+                Dim login As New frmLogin
+                login.Show()
+                login.txtUserId.Text = "1"
+                login.txtPassword.Text = "1"
+                OnForm(Of frmMain)(Sub(m)
+                                       Try
+                                           act(m)
+                                       Catch ex As Exception
+                                           err = ex
+                                       End Try
+                                       answers.Clear()
+                                       Answer("Yes")
+                                       m.Close()
+                                   End Sub)
+                login.btnOK.PerformClick()
+            End Sub)
+        If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
     End Sub
 
     ''' <summary>Answers the next message boxes with these buttons ("Yes", "No", "OK").</summary>

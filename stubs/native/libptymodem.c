@@ -2,10 +2,14 @@
  * A pseudo-terminal has no DTR/RTS/CTS/DSR/CD, so Mono's SerialPort.Open fails on one with
  * "Inappropriate ioctl for device". Loaded with LD_PRELOAD into the program's Mono process, this
  * answers the modem-line ioctls for pty file descriptors from a per-descriptor register (the far
- * side always shows CTS, DSR and CD) and passes every other call to the real ioctl. */
+ * side always shows CTS, DSR and CD) and passes every other call to the real ioctl.
+ * A Windows serial port also returns at once from a read of zero bytes, where Mono's first waits
+ * for data; the program reads BytesToRead bytes, often none, so an endless wait on a pty with
+ * nothing to read reports it readable and the zero-byte read returns at once. */
 #define _GNU_SOURCE
 #include <dlfcn.h>
 #include <errno.h>
+#include <poll.h>
 #include <stdarg.h>
 #include <sys/ioctl.h>
 #include <sys/stat.h>
@@ -20,9 +24,10 @@ static int is_pty(int fd)
     return major(st.st_rdev) >= 136 && major(st.st_rdev) <= 143; /* Unix98 pty slaves */
 }
 
+static int (*real)(int, unsigned long, void *);
+
 int ioctl(int fd, unsigned long req, ...)
 {
-    static int (*real)(int, unsigned long, void *);
     va_list ap;
     va_start(ap, req);
     void *arg = va_arg(ap, void *);
@@ -39,4 +44,18 @@ int ioctl(int fd, unsigned long req, ...)
         return 0;
     }
     return real(fd, req, arg);
+}
+
+int poll(struct pollfd *fds, nfds_t n, int timeout)
+{
+    static int (*real_poll)(struct pollfd *, nfds_t, int);
+    int avail = 0;
+    if (!real_poll) real_poll = (int (*)(struct pollfd *, nfds_t, int))dlsym(RTLD_NEXT, "poll");
+    if (!real) real = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
+    if (n == 1 && timeout < 0 && (fds[0].events & POLLIN) && is_pty(fds[0].fd)
+        && real(fds[0].fd, FIONREAD, &avail) == 0 && avail == 0) {
+        fds[0].revents = POLLIN;
+        return 1;
+    }
+    return real_poll(fds, n, timeout);
 }
