@@ -1,0 +1,10 @@
+#!/usr/bin/env bash
+# Starts InterLock on the current DISPLAY with the stand-ins it needs: builds it if needed, starts the door lock
+# on its serial line (/dev/ttyUSB0), the card reader and the PDF printer, and stops the lock when the program ends.
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build src/InterLock.vbproj -nologo -v q -clp:ErrorsOnly
+bash stubs/devices.sh start >/dev/null
+trap 'bash stubs/devices.sh stop' EXIT
+cd src/bin/Debug
+MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono InterLock.exe
