@@ -394,6 +394,7 @@ Partial Public Class frmMain
 
                     'DL　ID正規化処理
                     '6列目(ID　表示列)の値が存在しない際に行数を求める。
+                    lngBlankCnt = spdRefer_Taihi.ActiveSheet.RowCount
                     For lngLoopCnt = 0 To (spdRefer_Taihi.ActiveSheet.RowCount - 1)
                         If spdRefer_Taihi.ActiveSheet.Cells(lngLoopCnt, 5).Text.Trim.Length = 0 Then
                             lngBlankCnt = lngLoopCnt

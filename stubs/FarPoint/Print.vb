@@ -29,6 +29,14 @@ Namespace Global.FarPoint.Win.Spread
                 End If
                 If p.mInfo.Preview Then
                     Using pv As New PrintPreviewDialog With {.Document = doc, .Width = 800, .Height = 600}
+                        ' Mono's preview leaves its print button (the toolbar's first) without an action and the
+                        ' document on its preview controller: the button prints here.
+                        Dim bar = pv.Controls.OfType(Of ToolBar)().FirstOrDefault()
+                        If bar IsNot Nothing Then AddHandler bar.ButtonClick, Sub(s, e)
+                                                                               If e.Button IsNot bar.Buttons(0) Then Exit Sub
+                                                                               doc.PrintController = New StandardPrintController()
+                                                                               doc.Print()
+                                                                           End Sub
                         pv.ShowDialog()
                     End Using
                 Else
@@ -46,14 +54,16 @@ Namespace Global.FarPoint.Win.Spread
         Private Sub PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
             Dim g = e.Graphics
             ' Work in hundredths of an inch through a point page unit: Mono's printing clips text drawn in
-            ' Display units at the page width taken as points. Font sizes are raised to undo the scale.
+            ' Display units at the page width taken as points. Printed text keeps its font's size under the scale; a
+            ' preview's scales with it, so its font sizes are raised to undo the scale.
+            Dim k = If(CType(sender, PrintDocument).PrintController.IsPreview, 0.72F, 1.0F)
             g.PageUnit = GraphicsUnit.Point
             g.ScaleTransform(0.72F, 0.72F)
             Dim bounds = e.PageBounds
             Dim left = CSng(mInfo.Margin.Left), right = bounds.Width - 40.0F
-            Using font As New Font(SystemFonts.DefaultFont.FontFamily, 9.0F * Zoom / 0.72F),
-                  hfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / 0.72F),
-                  bfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / 0.72F, FontStyle.Bold),
+            Using font As New Font(SystemFonts.DefaultFont.FontFamily, 9.0F * Zoom / k),
+                  hfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / k),
+                  bfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / k, FontStyle.Bold),
                   fmt As New StringFormat(StringFormatFlags.NoWrap) With {.Trimming = StringTrimming.Character, .LineAlignment = StringAlignment.Center}
                 Dim rowH = font.GetHeight(g) * 1.5F
                 Dim headerY = CSng(mInfo.Margin.Header)
