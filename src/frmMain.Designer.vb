@@ -1775,6 +1775,7 @@ Partial Class frmMain
         Me.spdEditList_taihi_Sheet1.ColumnHeader.Cells(0, 3).Text = "管理番号"
         Me.spdEditList_taihi_Sheet1.ColumnHeader.Cells(0, 4).Text = "カギ情報"
         Me.spdEditList_taihi_Sheet1.ColumnHeader.Cells(0, 5).Text = "ランク"
+        Me.spdEditList_taihi_Sheet1.Columns(5).Visible = False
         '
         'GroupBox5
         '
