@@ -179,6 +179,7 @@ Public Class DeviceTests
                                       C & "|7|Hanako [その他]|マネージャーカード開錠|145"},
                                      hist.Where(Function(h) h.EndsWith("|146") OrElse h.EndsWith("|145") OrElse h.StartsWith(B)).OrderBy(Function(h) h))
                         Assert.DoesNotContain("", Rows(m.spdRefer.ActiveSheet, 7))     ' every event has its name
+                        Assert.Contains("カード認証エラー|150", Rows(m.spdRefer.ActiveSheet, 7, 8))   ' the unknown card D
                         Assert.Equal("マネージャーカード開錠", GetRirekiInfo("WHERE QTEVENTRECORD.KEY_ID = '" & C & "'").Rows.Cast(Of DataRow).Last()("EVENT_NM"))
                     End Sub)
     End Sub

@@ -11,9 +11,9 @@
 ' A table row (a password or a key) is 16 bytes, as M, B and K send it: kind (1 master password,
 ' 3 user password, 4 or 2 key rank), then for a password up to 15 digits (digit 0 coded 10, unused
 ' 0), for a key its number and 8 ID bytes. State is kept in memory for the life of the process.
-' Event codes (GetRireki, QTEVENT): 91/92 opened by an M card (rank 2) / user card (a refused card
-' logs nothing: QTEVENT names no such event), 9A/9B and 9F/A0 M / user card registered and deleted by
-' an upload, A1 clock set, A2 ID changed, A3 initialised, A5 + mode, A6 + 0 master / 1 user password changed.
+' Event codes (GetRireki, QTEVENT): 91/92 opened by an M card (rank 2) / user card, 96 card refused,
+' 9A/9B and 9F/A0 M / user card registered and deleted by an upload, A1 clock
+' set, A2 ID changed, A3 initialised, A5 + mode, A6 + 0 master / 1 user password changed.
 Imports System.IO
 Imports System.Threading
 
@@ -287,6 +287,7 @@ Module DoorLock
     Private Sub Touch(ByVal id() As Byte)
         Dim key = Find(m_Keys, New Byte() {0, 0}.Concat(id).ToArray())
         If key Is Nothing Then
+            LogEvent(&H96, id)
             Console.WriteLine("refused " & BitConverter.ToString(id))
         Else
             LogEvent(If(key(0) = 2, &H91, &H92), id)
