@@ -123,7 +123,6 @@ Partial Class frmUserEdit
         Me.btnRead.TabIndex = 4
         Me.btnRead.Text = "読込"
         Me.btnRead.UseVisualStyleBackColor = True
-        Me.btnRead.Visible = False
         '
         'btnPro_1
         '

@@ -264,7 +264,7 @@ Public Class frmUserEdit
                     System.IO.File.Copy(l_FilePath, tempImageFilePath, True)
                     EncryptFile(l_FilePath, My.Application.Info.DirectoryPath & "\Img\" & RegistKey.IMG_FILEPATH)
 
-                    l_Image = Image.FromFile(tempImageFilePath)
+                    l_Image = Image.FromFile(tempImageFilePath.Replace("\", IO.Path.DirectorySeparatorChar))
                     PicPreview.Image = l_Image
                 End If
             End If
@@ -355,7 +355,7 @@ Public Class frmUserEdit
                     ' returns False, the file is loaded as a plain image, so both encrypted and
                     ' plain files can be chosen.
                     If DecryptFile(strFilePath, My.Application.Info.DirectoryPath & "\Temp\" & fileName) = True Then
-                        l_Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Temp\" & fileName)
+                        l_Image = Image.FromFile((My.Application.Info.DirectoryPath & "\Temp\" & fileName).Replace("\", IO.Path.DirectorySeparatorChar))
                     Else
                         l_Image = Image.FromFile(strFilePath)
                     End If
@@ -471,7 +471,7 @@ Public Class frmUserEdit
                     ' points at this temp copy, so saving encrypts it back into Img.
                     strImgTemp = My.Application.Info.DirectoryPath & "\Temp\" & strImg
                     DecryptFile(My.Application.Info.DirectoryPath & "\Img\" & strImg, strImgTemp)
-                    l_Image = Image.FromFile(strImgTemp)
+                    l_Image = Image.FromFile(strImgTemp.Replace("\", IO.Path.DirectorySeparatorChar))
                     PicPreview.Image = l_Image
                     l_FilePath = strImgTemp
                 End If
