@@ -48,7 +48,7 @@ Public Class KeyDatabaseTests
                     End Sub)
         Finally
             Environment.SetEnvironmentVariable("SONY_IDM_CARD", Nothing)
-            File.Delete(card)
+            File.Delete(card) : File.Delete(png)
         End Try
     End Sub
 
