@@ -3,8 +3,9 @@
 # on its serial line (/dev/ttyUSB0), the card reader and the PDF printer, and stops the lock when the program ends.
 set -euo pipefail
 cd "$(dirname "$0")"
+root=$PWD
 dotnet build src/InterLock.vbproj -nologo -v q -clp:ErrorsOnly
 bash stubs/devices.sh start >/dev/null
-trap 'bash stubs/devices.sh stop' EXIT
+trap 'bash "$root/stubs/devices.sh" stop' EXIT
 cd src/bin/Debug
-MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono InterLock.exe
+FONTCONFIG_FILE=$root/stubs/fonts.conf MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono InterLock.exe

@@ -9,7 +9,7 @@ bash stubs/devices.sh start
 trap 'bash "$root/stubs/devices.sh" stop' EXIT
 cd tests/bin/Debug
 status=0
-MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono xunit.console.exe InterLock.Tests.dll -noappdomain -noshadow \
+FONTCONFIG_FILE=$root/stubs/fonts.conf MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono xunit.console.exe InterLock.Tests.dll -noappdomain -noshadow \
   -xml results.xml "$@" || status=$?
 sed -n 's/.*<assembly [^>]*passed="\([0-9]*\)" failed="\([0-9]*\)".*/\1 passed, \2 failed/p' results.xml
 exit $status
