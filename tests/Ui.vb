@@ -149,7 +149,8 @@ Public Module Ui
                 Shown.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 Dim buttons = f.Controls.OfType(Of Button)().ToList()
                 Dim want = If(answers.Count > 0, answers.Dequeue(), buttons(0).Text)
-                buttons.First(Function(b) b.Text = want).PerformClick()
+                Dim click As MethodInvoker = AddressOf buttons.First(Function(b) b.Text = want).PerformClick
+                If f.InvokeRequired Then f.BeginInvoke(click) Else click()
                 Continue For
             End If
             Dim h = handlers.FirstOrDefault(Function(x) x.Key(f))
@@ -157,7 +158,9 @@ Public Module Ui
             seen.Add(f)
             handlers.Remove(h)
             ' posted, so that a dialog the action opens gets this timer's ticks in its own loop
-            host.BeginInvoke(New MethodInvoker(Sub() h.Value.Invoke(f)))
+            ' (a form of another UI thread, e.g. mdlMain.Main's, gets it in that thread's loop)
+            Dim target As Control = If(f.InvokeRequired, f, host)
+            target.BeginInvoke(New MethodInvoker(Sub() h.Value.Invoke(f)))
         Next
     End Sub
 End Module
