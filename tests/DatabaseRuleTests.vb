@@ -14,7 +14,7 @@ Public Class DatabaseRuleTests
     <Fact>
     Public Sub Next_control_number_takes_the_first_gap_of_its_rank()
         Ui.Run(Sub()
-                   For Each n In {"0", "1", "2", "2", "4"}
+                   For Each n In {"0", "1", "1", "2", "4"}
                        InsertQTDATAEDIT("A" & n, "1", n)
                    Next
                    InsertQTDATAEDIT("B2", "2", "2")
