@@ -1,12 +1,6 @@
 ' Jobs 30-32: administrator users, database backup and restore.
 Public Class AdminTests
 
-    Private Shared Sub Pick(spd As FarPoint.Win.Spread.FpSpread, row As Integer)
-        Ui.Pump(50)
-        Dim g = spd.Controls.OfType(Of DataGridView)().First()
-        g.CurrentCell = g(1, row)
-    End Sub
-
     Private Shared Function User(id As String) As String
         Dim t = GetQTUSER(id)
         If t.Rows.Count = 0 Then Return ""

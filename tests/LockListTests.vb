@@ -1,13 +1,6 @@
 ' Jobs 8 and 9: the lock list on the lock selection tab, without a connected lock.
 Public Class LockListTests
 
-    ''' <summary>Picks a row of a grid as a user clicks it (the grid's current cell moves, LeaveCell follows).</summary>
-    Private Shared Sub Pick(spd As FarPoint.Win.Spread.FpSpread, row As Integer, Optional col As Integer = 1)
-        Ui.Pump(50)
-        Dim g = spd.Controls.OfType(Of DataGridView)().First()
-        g.CurrentCell = g(col, row)
-    End Sub
-
     Private Shared Function Names() As String
         Return String.Join(",", GetQTDL().Rows.Cast(Of DataRow).Select(Function(r) r("DL_ID") & "=" & r("DL_NM")))
     End Function

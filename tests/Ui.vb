@@ -140,6 +140,13 @@ Public Module Ui
         Loop
     End Sub
 
+    ''' <summary>Picks a row of a grid as a user clicks it (the grid's current cell moves, LeaveCell follows).</summary>
+    Public Sub Pick(spd As FarPoint.Win.Spread.FpSpread, row As Integer, Optional col As Integer = 1)
+        Pump(50)
+        Dim g = spd.Controls.OfType(Of DataGridView)().First()
+        g.CurrentCell = g(col, row)
+    End Sub
+
     Private Sub Tick(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             If seen.Contains(f) OrElse f.IsDisposed Then Continue For
