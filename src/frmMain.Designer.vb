@@ -1750,6 +1750,7 @@ Partial Class frmMain
         ComboBoxCellType1.EditorValue = FarPoint.Win.Spread.CellType.EditorValue.Index
         ComboBoxCellType1.Items = New String() {"ユーザーカード", "Ｍカード"}
         Me.spdEditList_Sheet1.Columns(2).CellType = ComboBoxCellType1
+        Me.spdEditList_Sheet1.Columns(3).CellType = New FarPoint.Win.Spread.CellType.NumberCellType()
         Me.spdEditList_Sheet1.Columns(1).Locked = True
         Me.spdEditList_Sheet1.Columns(4).Locked = True
         Me.spdEditList_Sheet1.Columns(5).Locked = True

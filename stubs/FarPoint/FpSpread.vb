@@ -273,6 +273,10 @@ Namespace Global.FarPoint.Win.Spread
         End Sub
 
         Private Sub mGrid_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles mGrid.EditingControlShowing
+            If TypeOf e.Control Is TextBox Then
+                RemoveHandler e.Control.KeyPress, AddressOf NumberKeyPress
+                AddHandler e.Control.KeyPress, AddressOf NumberKeyPress
+            End If
             ' the combo's list is drawn here, so Japanese items show under Mono too
             Dim cb = TryCast(e.Control, ComboBox)
             If cb Is Nothing Then Exit Sub
@@ -292,6 +296,12 @@ Namespace Global.FarPoint.Win.Spread
                                                         mGrid.NotifyCurrentCellDirty(True)
                                                         mGrid.CommitEdit(DataGridViewDataErrorContexts.Commit)
                                                     End Sub
+        End Sub
+
+        Private Sub NumberKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+            Dim cur = mGrid.CurrentCell
+            If cur IsNot Nothing AndAlso TypeOf mSheet.EffectiveType(cur.RowIndex, cur.ColumnIndex) Is NumberCellType AndAlso
+                Not Char.IsControl(e.KeyChar) AndAlso Not Char.IsDigit(e.KeyChar) Then e.Handled = True
         End Sub
 
         Private Sub mGrid_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles mGrid.CellValueChanged

@@ -35,6 +35,11 @@ Namespace Global.FarPoint.Win.Spread.CellType
     Public Class CheckBoxCellType
         Implements ICellType
     End Class
+
+    ' A number cell: the user can type digits only.
+    Public Class NumberCellType
+        Implements ICellType
+    End Class
 End Namespace
 
 Namespace Global.FarPoint.Win.Spread
