@@ -5,6 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 root=$PWD
 dotnet build src/InterLock.vbproj -nologo -v q -clp:ErrorsOnly
+mkdir -p "$HOME/Desktop"   # Mono's file dialogs open there and complain when it is missing
 bash stubs/devices.sh start >/dev/null
 trap 'bash "$root/stubs/devices.sh" stop' EXIT
 cd src/bin/Debug

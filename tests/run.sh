@@ -5,6 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 root=$PWD
 dotnet build tests/InterLock.Tests.vbproj -nologo -v q -clp:ErrorsOnly
+mkdir -p "$HOME/Desktop"   # Mono's file dialogs open there and complain when it is missing
 bash stubs/devices.sh start
 trap 'bash "$root/stubs/devices.sh" stop' EXIT
 cd tests/bin/Debug
