@@ -8,9 +8,11 @@ dotnet build tests/InterLock.Tests.vbproj -nologo -v q -clp:ErrorsOnly
 mkdir -p "$HOME/Desktop"   # Mono's file dialogs open there and complain when it is missing
 bash stubs/devices.sh start
 trap 'bash "$root/stubs/devices.sh" stop' EXIT
-cd tests/bin/Debug
-status=0
-FONTCONFIG_FILE=$root/stubs/fonts.conf MONO_IOMAP=all LD_PRELOAD=$PWD/libptymodem.so mono xunit.console.exe InterLock.Tests.dll -noappdomain -noshadow \
-  -xml results.xml "$@" || status=$?
-sed -n 's/.*<assembly [^>]*passed="\([0-9]*\)" failed="\([0-9]*\)".*/\1 passed, \2 failed/p' results.xml
-exit $status
+cd tests/bin/Debug && rm -f results.xml
+# The totals come from the results file: under Mono a form's finalizer may still fail once the run has ended.
+MONO_IOMAP=all FONTCONFIG_FILE=$root/stubs/fonts.conf LD_PRELOAD=$PWD/libptymodem.so mono xunit.console.exe \
+  InterLock.Tests.dll -noappdomain -noshadow -xml results.xml "$@" || true
+totals=$(sed -n 's/.*<assembly [^>]* total="\([0-9]*\)" passed="\([0-9]*\)" failed="\([0-9]*\)".* errors="\([0-9]*\)".*/\1 \2 \3 \4/p' results.xml)
+read -r total passed failed errors <<<"${totals:-0 0 1 0}"
+echo "$passed passed, $failed failed"
+[ "$total" -gt 0 ] && [ "$failed" -eq 0 ] && [ "$errors" -eq 0 ]
