@@ -114,7 +114,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub Cards_fill_the_key_box_keys_go_to_the_lock_come_back_and_open_it_in_the_history()
         Const A = "0000000000000001", B = "00000000000000A2", C = "0123456789ABCDEF", D = "0000000000000999"
-        Directory.CreateDirectory(Ui.Dir & "Temp")          ' made by Main at start, as are the event names
+        ' the event names are fixed by Main at start
         Ui.LoggedIn(Sub(m)
                         UpdateQTEVENT()
                         For Each k In {New gt_RegistKey With {.KEY_ID = A, .CTRL_NO = "5", .RANK = "4", .USERNM = "U0"},

@@ -167,9 +167,8 @@ End Class
 
 ''' <summary>Files for the file and print jobs: a scratch folder, and a print through the dialogs.</summary>
 Friend Module JobFiles
-    ''' <summary>A new empty folder (path ends in "/"); also the program's Temp folder, which Main makes.</summary>
+    ''' <summary>A new empty folder (path ends in "/").</summary>
     Function Scratch() As String
-        Directory.CreateDirectory(Ui.Dir & "Temp")
         Dim d = Path.Combine(Path.GetTempPath(), "jobfiles-" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(d)
         Return d

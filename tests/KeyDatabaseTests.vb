@@ -207,7 +207,6 @@ Public Class KeyDatabaseTests
         failure = Nothing
         Try
             Ui.LoggedIn(Sub(m)
-                            Directory.CreateDirectory(Ui.Dir & "Temp")
                             m.tlsMenuFunc04.PerformClick()
                             act(m)
                         End Sub)

@@ -36,6 +36,7 @@ Public Class LoginTests
                                              Ui.Answer("Yes")
                                              m.Close()
                                          End Sub)
+                   Directory.Delete(Ui.Dir & "Temp", True)
                    Start()
                    Assert.Equal({"agree True False", "ok True", "login", "main"}, seen)
                    Assert.Equal(Environment.MachineName, IniFileGet("ACCSEPT"))

@@ -57,6 +57,9 @@ Public Module Ui
 
     Private Sub Fresh()
         answers.Clear() : handlers.Clear() : Shown.Clear()
+        ' the program's own state as a new start leaves it (Main makes the Temp folder)
+        g_blnConnectFlg = False : g_SearchFlg = False : g_SearchSpdDbWhere = "" : g_MaxUser = 0 : Db_trn = Nothing
+        Directory.CreateDirectory(Dir & "Temp")
         MDB_Disconnect()
         g_MdbPath = Dir.TrimEnd("/"c) & g_MdbFileName
         For Each f In {"Database/quameNia_ACS.Database", "quameNia_ACS.INI"}
