@@ -62,7 +62,7 @@ Public Module Ui
         Directory.CreateDirectory(Dir & "Temp")
         MDB_Disconnect()
         g_MdbPath = Dir.TrimEnd("/"c) & g_MdbFileName
-        For Each f In {"Database/quameNia_ACS.Database", "quameNia_ACS.INI"}
+        For Each f In {g_MdbFileName.Replace("\", "/").TrimStart("/"c), g_IniFileName}
             If Not File.Exists(Dir & f & ".orig") Then File.Copy(Dir & f, Dir & f & ".orig")
             File.Copy(Dir & f & ".orig", Dir & f, True)
         Next
