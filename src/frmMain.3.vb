@@ -639,8 +639,14 @@ Partial Public Class frmMain
         Dim FilePath = My.Application.Info.DirectoryPath & "\doc\管理用ソフト操作マニュアル.pdf"
 
         Try
-            ' Any exception here, including a missing file, shows the same Acrobat Reader message.
-            System.Diagnostics.Process.Start(FilePath)
+            ' Any exception here, including a missing file or no opener, shows the same Acrobat Reader message.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                ' Mono runs files only: the desktop's opener shows the document.
+                If Not System.IO.File.Exists(FilePath.Replace("\", "/")) Then Throw New System.IO.FileNotFoundException(FilePath)
+                System.Diagnostics.Process.Start("xdg-open", """" & FilePath.Replace("\", "/") & """")
+            Else
+                System.Diagnostics.Process.Start(FilePath)
+            End If
         Catch ex As Exception
             MessageBox.Show( _
                "インストールガイドの表示にはAcrobatReaderが必要です。", _

@@ -275,6 +275,7 @@ Partial Public Class frmMain
 
             Dim frm As New frmSearch
             frm.ShowDialog()
+            frm.Dispose()
 
             '検索処理
             If g_SearchFlg Then
@@ -379,6 +380,7 @@ Partial Public Class frmMain
                         SearchSpdDb("")
                         SearchSpdEditList("", 0)
                     End If
+                    .Dispose()
                 End With
 
 

@@ -234,6 +234,7 @@ Partial Public Class frmMain
                     ' sort indicators and the highlight.
                     Call SearchSpdEditList("")
                 End If
+                .Dispose()
             End With
 
         Catch ex As Exception

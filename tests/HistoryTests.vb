@@ -175,16 +175,25 @@ Friend Module JobFiles
     End Function
 
     ''' <summary>Clicks a print button, says Yes, OK in the print dialog and Print in the preview, and returns
-    ''' the text of the PDF that the PDF printer writes (its header holds the print time).</summary>
+    ''' the text of the PDF that the PDF printer writes (its header holds the print time). Only the preview's
+    ''' Print sends a job.</summary>
     Function Print(button As Button) As String
         Dim outDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim before = If(Directory.Exists(outDir), Directory.GetFiles(outDir), {})
+        Dim jobs = Function()
+                       Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                       Dim n = p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+                       p.WaitForExit()
+                       Return n
+                   End Function
+        Dim queued = jobs(), atPreview = -1
         Ui.Answer("Yes")
         Ui.OnForm(Of Form)(Sub(f)
                                Assert.IsType(Of PrintDialog)(Ui.Owner(f))
-                               f.DialogResult = DialogResult.OK
+                               CType(f.AcceptButton, Button).PerformClick()
                            End Sub)
         Ui.OnForm(Of PrintPreviewDialog)(Sub(f)
+                                             atPreview = jobs()
                                              Dim bar = f.Controls.OfType(Of ToolBar)().First()
                                              bar.GetType().GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                                                  Invoke(bar, {New ToolBarButtonClickEventArgs(bar.Buttons(0))})
@@ -200,7 +209,7 @@ Friend Module JobFiles
                 Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
                 Dim text = p.StandardOutput.ReadToEnd()
                 p.WaitForExit()
-                If stamps.Any(Function(t) text.Contains(t)) Then Return text
+                If stamps.Any(Function(t) text.Contains(t)) Then Assert.Equal({queued, queued + 1}, {atPreview, jobs()}) : Return text
             Next
         Loop
         Return ""

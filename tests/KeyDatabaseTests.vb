@@ -202,6 +202,25 @@ Public Class KeyDatabaseTests
                 End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Closed_key_dialogs_are_disposed_before_the_collector_finds_them()
+        ' A dialog left to its finalizer is disposed on the finalizer's thread, where laying out its owner (the main
+        ' window) ends the program.
+        Dim closed As New List(Of Form)
+        OnDbTab(Sub(m)
+                    AddKey("00000000000000A1", "Tanaka", "4", "3")
+                    Search(m, Sub(f) closed.Add(f))
+                    For Each open As Action In {Sub() m.btnDBUpd.PerformClick(), Sub() Mouse(m.spdDb, 0, 1, True)}
+                        Dialog(Of frmUserEdit)(Sub(f)
+                                                   closed.Add(f)
+                                                   f.Close()
+                                               End Sub)
+                        open()
+                    Next
+                    Assert.Equal({True, True, True}, closed.Select(Function(f) f.IsDisposed))
+                End Sub)
+    End Sub
+
     ''' <summary>Logs in and runs act on the main window showing the key database tab.</summary>
     Private Sub OnDbTab(act As Action(Of frmMain))
         failure = Nothing

@@ -86,22 +86,23 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub Manual_menu_opens_the_manual_beside_the_program()
-        ' Mono hands a document to the desktop's opener only when it cannot run the file itself, so an executable
-        ' manual stands in for "opened": it leaves a mark.
+        ' A logging xdg-open, first on the PATH, stands in for the desktop's opener.
+        Dim bin = JobFiles.Scratch()
+        Dim log = bin & "opened"
         Dim manual = Ui.Dir & "doc/管理用ソフト操作マニュアル.pdf"
-        Dim mark = Ui.Dir & "manual.opened"
         Dim keep = File.ReadAllBytes(manual)
-        File.Delete(mark)
-        File.WriteAllText(manual, "#!/bin/sh" & vbLf & "touch '" & mark & "'" & vbLf)
-        Process.Start(New ProcessStartInfo("chmod", "+x """ & manual & """") With {.UseShellExecute = False}).WaitForExit()
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        File.WriteAllText(bin & "xdg-open", "#!/bin/sh" & vbLf & "echo ""$1"" > '" & log & "'" & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x """ & bin & "xdg-open""") With {.UseShellExecute = False}).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin.TrimEnd("/"c) & ":" & path)
         Try
             Ui.LoggedIn(Sub(m)
                             m.tlsMenuManual.PerformClick()
                             For i = 1 To 50
-                                If File.Exists(mark) Then Exit For
+                                If File.Exists(log) AndAlso File.ReadAllText(log) <> "" Then Exit For
                                 Ui.Pump(20)
                             Next
-                            Assert.True(File.Exists(mark))
+                            Assert.Equal(manual & vbLf, File.ReadAllText(log))
                             Assert.Empty(Ui.Shown)
                             ' without it the user is told what is missing
                             File.Delete(manual)
@@ -109,9 +110,8 @@ Public Class MainWindowTests
                             Assert.Equal({"インストールガイドの表示にはAcrobatReaderが必要です。"}, Ui.Shown)
                         End Sub)
         Finally
+            Environment.SetEnvironmentVariable("PATH", path)
             File.WriteAllBytes(manual, keep)
-            Process.Start(New ProcessStartInfo("chmod", "-x """ & manual & """") With {.UseShellExecute = False}).WaitForExit()
-            File.Delete(mark)
         End Try
     End Sub
 End Class

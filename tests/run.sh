@@ -9,7 +9,7 @@ mkdir -p "$HOME/Desktop"   # Mono's file dialogs open there and complain when it
 bash stubs/devices.sh start
 trap 'bash "$root/stubs/devices.sh" stop' EXIT
 cd tests/bin/Debug && rm -f results.xml
-# The totals come from the results file: under Mono a form's finalizer may still fail once the run has ended.
+# The totals come from the results file (the runner ends non-zero when a test fails).
 MONO_IOMAP=all FONTCONFIG_FILE=$root/stubs/fonts.conf LD_PRELOAD=$PWD/libptymodem.so mono xunit.console.exe \
   InterLock.Tests.dll -noappdomain -noshadow -xml results.xml "$@" || true
 totals=$(sed -n 's/.*<assembly [^>]* total="\([0-9]*\)" passed="\([0-9]*\)" failed="\([0-9]*\)".* errors="\([0-9]*\)".*/\1 \2 \3 \4/p' results.xml)

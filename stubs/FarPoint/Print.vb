@@ -23,7 +23,7 @@ Namespace Global.FarPoint.Win.Spread
                                            End Sub
                 AddHandler doc.PrintPage, AddressOf p.PrintPage
                 If p.mInfo.ShowPrintDialog Then
-                    Using dlg As New PrintDialog With {.Document = doc, .UseEXDialog = True}
+                    Using dlg As New PrintDialog With {.PrinterSettings = doc.PrinterSettings, .UseEXDialog = True}
                         If dlg.ShowDialog() <> DialogResult.OK Then Exit Sub
                     End Using
                 End If
@@ -37,6 +37,7 @@ Namespace Global.FarPoint.Win.Spread
                                                                                doc.PrintController = New StandardPrintController()
                                                                                doc.Print()
                                                                            End Sub
+                        pv.PrintPreviewControl.Zoom = 1.0   ' full size: Mono's fitted page is too small to read
                         pv.ShowDialog()
                     End Using
                 Else
@@ -53,17 +54,17 @@ Namespace Global.FarPoint.Win.Spread
 
         Private Sub PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
             Dim g = e.Graphics
-            ' Work in hundredths of an inch through a point page unit: Mono's printing clips text drawn in
-            ' Display units at the page width taken as points. Printed text keeps its font's size under the scale; a
-            ' preview's scales with it, so its font sizes are raised to undo the scale.
-            Dim k = If(CType(sender, PrintDocument).PrintController.IsPreview, 0.72F, 1.0F)
-            g.PageUnit = GraphicsUnit.Point
-            g.ScaleTransform(0.72F, 0.72F)
+            ' Work in hundredths of an inch: a printed page through a point page unit (Mono's printing clips text drawn
+            ' in Display units at the page width taken as points), a preview's bitmap through pixels (its text
+            ' drawn in points lands at the wrong place).
+            Dim preview = CType(sender, PrintDocument).PrintController.IsPreview
+            g.PageUnit = If(preview, GraphicsUnit.Pixel, GraphicsUnit.Point)
+            g.ScaleTransform(If(preview, g.DpiX / 100, 0.72F), If(preview, g.DpiY / 100, 0.72F))
             Dim bounds = e.PageBounds
             Dim left = CSng(mInfo.Margin.Left), right = bounds.Width - 40.0F
-            Using font As New Font(SystemFonts.DefaultFont.FontFamily, 9.0F * Zoom / k),
-                  hfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / k),
-                  bfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F / k, FontStyle.Bold),
+            Using font As New Font(SystemFonts.DefaultFont.FontFamily, 9.0F * Zoom),
+                  hfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F),
+                  bfont As New Font(SystemFonts.DefaultFont.FontFamily, 10.0F, FontStyle.Bold),
                   fmt As New StringFormat(StringFormatFlags.NoWrap) With {.Trimming = StringTrimming.Character, .LineAlignment = StringAlignment.Center}
                 Dim rowH = font.GetHeight(g) * 1.5F
                 Dim headerY = CSng(mInfo.Margin.Header)
