@@ -642,8 +642,9 @@ Partial Public Class frmMain
             ' Any exception here, including a missing file or no opener, shows the same Acrobat Reader message.
             If Environment.OSVersion.Platform = PlatformID.Unix Then
                 ' Mono runs files only: the desktop's opener shows the document.
-                If Not System.IO.File.Exists(FilePath.Replace("\", "/")) Then Throw New System.IO.FileNotFoundException(FilePath)
-                System.Diagnostics.Process.Start("xdg-open", """" & FilePath.Replace("\", "/") & """")
+                FilePath = FilePath.Replace("\", System.IO.Path.DirectorySeparatorChar)
+                If Not System.IO.File.Exists(FilePath) Then Throw New System.IO.FileNotFoundException(FilePath)
+                System.Diagnostics.Process.Start("xdg-open", """" & FilePath & """")
             Else
                 System.Diagnostics.Process.Start(FilePath)
             End If

@@ -180,12 +180,7 @@ Friend Module JobFiles
     Function Print(button As Button) As String
         Dim outDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim before = If(Directory.Exists(outDir), Directory.GetFiles(outDir), {})
-        Dim jobs = Function()
-                       Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                       Dim n = p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
-                       p.WaitForExit()
-                       Return n
-                   End Function
+        Dim jobs = Function() Output("lpstat", "-W all -o").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
         Dim queued = jobs(), atPreview = -1
         Ui.Answer("Yes")
         Ui.OnForm(Of Form)(Sub(f)
@@ -206,12 +201,19 @@ Friend Module JobFiles
         Do While Now < until
             Threading.Thread.Sleep(500)
             For Each f In If(Directory.Exists(outDir), Directory.GetFiles(outDir), {}).Except(before)
-                Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                Dim text = p.StandardOutput.ReadToEnd()
-                p.WaitForExit()
+                Dim text = Output("pdftotext", "-layout """ & f & """ -")
                 If stamps.Any(Function(t) text.Contains(t)) Then Assert.Equal({queued, queued + 1}, {atPreview, jobs()}) : Return text
             Next
         Loop
         Return ""
+    End Function
+
+    ''' <summary>What a command writes to its standard output.</summary>
+    Private Function Output(file As String, args As String) As String
+        Using p = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text
+        End Using
     End Function
 End Module
