@@ -311,6 +311,9 @@ Partial Public Class frmMain
             'ドアロック選択タブの初期化
             '切断表示を消す
             ConnectInitTabs0()
+            ' ConnectInitTabs0 closes the window when the lock cannot be listed; once that close has
+            ' disconnected, the rest is not set up on the closed port.
+            If Not g_blnConnectFlg Then Exit Sub
 
             'ドアロック設定タブの初期化
             ConnectInitTabs1()
@@ -422,7 +425,7 @@ Partial Public Class frmMain
         ' settings tab and its menu item.
         If g_LoginUserAuth(intTerm).AUTH_SETCHG = 0 Then
             Me.tlsMenuFunc02.Visible = False
-            Me.tlsSepFunc02.Visible = False
+            Me.tlsSepFunc01.Visible = False
             utbMain.Tabs(1).Visible = False
         Else
             Me.tlsMenuFunc02.Visible = True

@@ -467,8 +467,8 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.WaitCursor
 
             ' The clock display is stopped while the new time is sent, so a tick cannot overwrite
-            ' the boxes. It is restarted only after both boxes hold the new value, so counting
-            ' resumes from the time that was written.
+            ' the boxes. It is restarted after both boxes hold the new value, so counting resumes
+            ' from the time that was written, or as it was when the lock does not take the time.
             Me.TimerDlDate.Enabled = False
 
 
@@ -477,6 +477,7 @@ Partial Public Class frmMain
                 Dim strMessage(0) As String
                 strMessage(0) = "設定時刻"  '設定時刻,変更できませんでした。
                 OutputMESSAGE(10, strMessage)
+                Me.TimerDlDate.Enabled = True
                 Exit Sub
             End If
 

@@ -364,6 +364,8 @@ Partial Public Class frmMain
                 .DefaultExt = "rireki"
                 .FilterIndex = 1
 
+                ' Err may still hold an error that an earlier handler threw on; only this dialog's counts.
+                Err.Clear()
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                     'キャンセル以外の場合
                     If Err.Number = 0 Then
@@ -558,6 +560,7 @@ Partial Public Class frmMain
             End With
 
         Catch ex As Exception
+            spdRefer.ActiveSheet.Columns(8).Visible = False
 
             If Err.Number = 57 Then
                 OutputMESSAGE(43)

@@ -502,6 +502,8 @@ Partial Public Class frmMain
                 .DefaultExt = "data"
                 .FilterIndex = 1
 
+                ' Err may still hold an error that an earlier handler threw on; only this dialog's counts.
+                Err.Clear()
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then
                     If Err.Number = 0 Then
                         mFileName = .FileName

@@ -501,6 +501,7 @@ Partial Public Class frmMain
             Call OutputMESSAGE(3, "ドアロックよりダウンロード")
 
         Catch ex As Exception
+            RollbackTransaction()
             Throw ex
         Finally
             ' Runs on every exit, including cancel and rollback, so the cursor and progress
@@ -611,6 +612,8 @@ Partial Public Class frmMain
                 .DefaultExt = "list"
                 .FilterIndex = 1
 
+                ' Err may still hold an error that an earlier handler threw on; only this dialog's counts.
+                Err.Clear()
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                     If Err.Number = 0 Then

@@ -818,6 +818,7 @@ Partial Public Class frmMain
 
                 If SaveDBEditList(intRet) = False Then
                     Call RollbackTransaction()
+                    Exit Sub
                 End If
             Next
 

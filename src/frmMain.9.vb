@@ -989,6 +989,8 @@ Partial Public Class frmMain
             Call OutputMESSAGE(3, strMessag)
 
         Catch ex As System.Exception
+            ' A failed backup leaves the database connected again.
+            If Db_cn.State = ConnectionState.Closed Then MDB_Connect(g_MdbPath)
             Throw ex
         Finally
             Me.Cursor = Cursors.Default
@@ -1097,6 +1099,7 @@ Partial Public Class frmMain
             If Not File.Exists(g_MdbPath) Then
                 File.Copy(My.Application.Info.DirectoryPath & "\DB_BK\" & strBKFileName, g_MdbPath, True)
             End If
+            If Db_cn.State = ConnectionState.Closed Then MDB_Connect(g_MdbPath)
 
             Throw ex
         Finally

@@ -337,6 +337,8 @@ Public Class frmUserEdit
                 .FilterIndex = 1
                 .FileName = ""
 
+                ' Err may still hold an error that an earlier handler threw on; only this dialog's counts.
+                Err.Clear()
                 If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
                     If Err.Number = 0 Then
@@ -351,11 +353,12 @@ Public Class frmUserEdit
                     End If
 
                     fileName = DateAndTime.Now.ToString("yyyyMMddHHmmss") & ".jpg"
-                    ' A file that decrypts is shown from its decrypted temp copy. If DecryptFile
-                    ' returns False, the file is loaded as a plain image, so both encrypted and
-                    ' plain files can be chosen.
+                    ' A file that decrypts is shown from its decrypted temp copy, which saving then
+                    ' encrypts into Img. If DecryptFile returns False, the file is loaded as a plain
+                    ' image, so both encrypted and plain files can be chosen.
                     If DecryptFile(strFilePath, My.Application.Info.DirectoryPath & "\Temp\" & fileName) = True Then
-                        l_Image = Image.FromFile((My.Application.Info.DirectoryPath & "\Temp\" & fileName).Replace("\", IO.Path.DirectorySeparatorChar))
+                        strFilePath = My.Application.Info.DirectoryPath & "\Temp\" & fileName
+                        l_Image = Image.FromFile(strFilePath.Replace("\", IO.Path.DirectorySeparatorChar))
                     Else
                         l_Image = Image.FromFile(strFilePath)
                     End If
@@ -524,8 +527,9 @@ Public Class frmUserEdit
                 Exit Sub
             End If
 
-            ' This reads everything buffered since the last tick. With nothing waiting the array
-            ' is empty, so no ID is produced and nothing changes.
+            ' A reply is read once its 11 bytes up to the last ID byte have come; a reply split
+            ' across ticks stays buffered until then, and with nothing waiting nothing changes.
+            If g_frmMain.SerialPort.BytesToRead < 11 Then Exit Sub
             Dim ReciveData2(g_frmMain.SerialPort.BytesToRead - 1) As Byte
             g_frmMain.SerialPort.Read(ReciveData2, 0, ReciveData2.GetLength(0))
 

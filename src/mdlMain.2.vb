@@ -225,7 +225,12 @@ Partial Public Module mdlMain
                     pSerialPort.DataBits = 8                 'データビット
                     pSerialPort.StopBits = IO.Ports.StopBits.One '停止ビット
 
-                    pSerialPort.Open()      'ドアロックに接続
+                    Try
+                        pSerialPort.Open()      'ドアロックに接続
+                    Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                        ' A port that is absent or held by another program is passed over.
+                        Continue For
+                    End Try
 
                     Dim SendData(4) As Byte '送信データ
                     SendData(0) = &H2
@@ -414,7 +419,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 4 Then
                     ReDim rcvData(0)
                     rcvData(0) = rcvData_a(4)
                     strVer = strVer & Hex(rcvData(0))
@@ -462,7 +467,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 4 Then
                     ReDim rcvData(0)
                     rcvData(0) = rcvData_a(4)
                     strVolt = strVolt & Hex(rcvData(0))
@@ -512,7 +517,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 9 Then
                     ReDim rcvData(0)
                     rcvData(0) = rcvData_a(4)
                     strDate = strDate & Hex(rcvData(0)).PadLeft(2, "0"c) & "/"
@@ -531,7 +536,7 @@ Partial Public Module mdlMain
                     strDate = strDate & Hex(rcvData(0)).PadLeft(2, "0"c) & ":"
 
                     rcvData(0) = rcvData_a(9)
-                    strDate = strDate & Hex(rcvData(0))
+                    strDate = strDate & Hex(rcvData(0)).PadLeft(2, "0"c)
                     Exit For
                 End If
             Next
@@ -578,7 +583,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 4 Then
                     ReDim rcvData(0)
                     rcvData(0) = rcvData_a(4)
                     strMode = strMode & Hex(rcvData(0))
@@ -628,7 +633,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 17 Then
                     ReDim rcvData(0)
 
                     rcvData(0) = rcvData_a(5)
@@ -704,7 +709,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
                 rcvData = rcvData_a
 
-                If rcvData_a.GetLength(0) > 0 Then
+                If rcvData_a.GetLength(0) > 17 Then
                     ReDim rcvData(0)
 
                     rcvData(0) = rcvData_a(5)
@@ -733,6 +738,7 @@ Partial Public Module mdlMain
                     strPass = strPass & EditPass(Hex(rcvData(0)), "0")
                     rcvData(0) = rcvData_a(17)
                     strPass = strPass & EditPass(Hex(rcvData(0)), "0")
+                    Exit For
                 End If
             Next
             Return strPass
@@ -760,6 +766,7 @@ Partial Public Module mdlMain
 
         Dim pMaxCnt As Integer
         Dim KeyIdCnt As Integer
+        Dim intNoReply As Integer = 0
         pMaxCnt = 0
         KeyIdCnt = 0
 
@@ -823,6 +830,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_b, 0, rcvData_b.GetLength(0))
 
                 If rcvData_b.GetLength(0) > 0 Then
+                    intNoReply = 0
 
                     ReDim KeyIdData(0)
 
@@ -850,7 +858,7 @@ Partial Public Module mdlMain
                         line = line & Hex(KeyIdData(0)).PadLeft(2, "0"c) & ":"
 
                         KeyIdData(0) = rcvData_b(9)
-                        line = line & Hex(KeyIdData(0))
+                        line = line & Hex(KeyIdData(0)).PadLeft(2, "0"c)
 
                         g_Rireki(pRecCnt).REC_DATE = line
 
@@ -926,6 +934,9 @@ Partial Public Module mdlMain
                     If pRecCnt >= pMaxCnt Then
                         Exit Do
                     End If
+                    ' A lock that no longer answers ends the read after ten empty replies in a row.
+                    intNoReply = intNoReply + 1
+                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(42, Nothing))
                 End If
 
             Loop
@@ -935,7 +946,9 @@ Partial Public Module mdlMain
 
             g_frmMain.StatusStrip1.Refresh()
         Catch ex As Exception
-
+            ' The records read whole are kept; one that broke off is dropped and the error shown.
+            If pRecCnt = 0 Then g_Rireki = Nothing Else ReDim Preserve g_Rireki(pRecCnt - 1)
+            MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -952,6 +965,7 @@ Partial Public Module mdlMain
         Dim i As Integer
         Dim j As Integer
         Dim MaxCnt As Integer
+        Dim intNoReply As Integer = 0
 
         i = 0
         pRecCnt = 0
@@ -979,7 +993,7 @@ Partial Public Module mdlMain
             Dim rcvData_a(pSerialPort.BytesToRead - 1) As Byte
             pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
 
-            If rcvData_a.GetLength(0) > 0 Then
+            If rcvData_a.GetLength(0) > 4 Then
                 MaxCnt = rcvData_a(4)
             End If
 
@@ -1010,6 +1024,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_b, 0, rcvData_b.GetLength(0))
 
                 If rcvData_b.GetLength(0) > 0 Then
+                    intNoReply = 0
                     Dim KeyIdData() As Byte
                     ReDim KeyIdData(0)
 
@@ -1066,6 +1081,10 @@ Partial Public Module mdlMain
                         g_frmMain.Cursor = Cursors.WaitCursor
 
                     End If
+                Else
+                    ' A lock that no longer answers ends the download after ten empty replies in a row.
+                    intNoReply = intNoReply + 1
+                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(42, Nothing))
                 End If
             Loop While pRecCnt < MaxCnt
 
@@ -1914,7 +1933,7 @@ Partial Public Module mdlMain
             Return True
         Catch ex As Exception
             desFileStream.Close()
-
+            fs.Close()
 
             If Err.Number = 5 Then  'DB接続中にEXCELを開いている場合
                 Return False

@@ -147,6 +147,17 @@ Public Class AdminTests
                                           "不正なファイルが指定されました。正しいファイルを指定してください。"}, Ui.Shown)
                             ' still connected to its own database
                             Assert.Equal(1, GetQTUSERList().Rows.Count)
+                            ' a backup into a folder that is not there, and a restore that breaks off after the
+                            ' database was put aside, fail with the program back on its own database
+                            m.txtDataBackup.Text = Path.Combine(Path.GetTempPath(), "il-no-folder")
+                            Ui.Answer("Yes")
+                            Assert.ThrowsAny(Of Exception)(Sub() m.btnDataBackup.PerformClick())
+                            Assert.Equal(ConnectionState.Open, Db_cn.State)
+                            m.txtDataRestore.Text = g_MdbPath
+                            Ui.Answer("Yes")
+                            Assert.Throws(Of FileNotFoundException)(Sub() m.btnDataRestore.PerformClick())
+                            Assert.Equal(ConnectionState.Open, Db_cn.State)
+                            Assert.Equal(1, GetQTUSERList().Rows.Count)
                         End Sub)
         Finally
             File.Delete(bad)

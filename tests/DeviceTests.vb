@@ -132,8 +132,22 @@ Public Class DeviceTests
                                                           f.btnRead.PerformClick()
                                                           Dev("card", "off")
                                                           Assert.Equal("00112233445566FF", f.txtIDm.Text)
-                                                          Dev("touch", C)
+                                                          ' a card frame that comes in two pieces is read once it is whole
+                                                          Dim frame As Byte() = {2, 9, Asc("F"), 0, 0, 0, 0, 0, 0, &H12, &H34, 0, 3}
+                                                          frame(11) = CByte(frame.Skip(2).Take(9).Aggregate(0, Function(x, y) x Xor y))
+                                                          Using line As New FileStream(If(Environment.GetEnvironmentVariable("DOORLOCK_DIR"), "/tmp/doorlock") & "/pty", FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+                                                              line.Write(frame, 0, 5)
+                                                              line.Flush()
+                                                              Ui.Pump(200)
+                                                              line.Write(frame, 5, 8)
+                                                          End Using
                                                           Dim until = Now.AddSeconds(5)
+                                                          Do While f.txtIDm.Text <> "0000000000001234" AndAlso Now < until
+                                                              Ui.Pump(50)
+                                                          Loop
+                                                          Assert.Equal("0000000000001234", f.txtIDm.Text)
+                                                          Dev("touch", C)
+                                                          until = Now.AddSeconds(5)
                                                           Do While f.txtIDm.Text <> C AndAlso Now < until
                                                               Ui.Pump(50)
                                                           Loop
@@ -181,6 +195,75 @@ Public Class DeviceTests
                         Assert.DoesNotContain("", Rows(m.spdRefer.ActiveSheet, 7))     ' every event has its name
                         Assert.Contains("カード認証エラー|150", Rows(m.spdRefer.ActiveSheet, 7, 8))   ' the unknown card D
                         Assert.Equal("マネージャーカード開錠", GetRirekiInfo("WHERE QTEVENTRECORD.KEY_ID = '" & C & "'").Rows.Cast(Of DataRow).Last()("EVENT_NM"))
+                    End Sub)
+    End Sub
+
+    ''' <summary>A frame as the lock sends it: 02, length, "A", the command's code, data, xor, 03.</summary>
+    Private Shared Function Reply(code As Char, ParamArray data As Byte()) As Byte()
+        Dim body = {CByte(Asc("A")), CByte(Asc(code))}.Concat(data).ToArray()
+        Return {CByte(2), CByte(body.Length)}.Concat(body).Concat({body.Aggregate(CByte(0), Function(x, b) x Xor b), CByte(3)}).ToArray()
+    End Function
+
+    ''' <summary>Plays a lock on a line of its own (a second socat pair): each command the program sends is
+    ''' answered with the next of replies, as given (cut short or Nothing for none); past them it is silent.</summary>
+    Private Shared Sub OnFakeLock(replies As Byte()(), act As Action(Of IO.Ports.SerialPort))
+        Dim dir = Path.Combine(Path.GetTempPath(), "il-fakelock")
+        Directory.CreateDirectory(dir)
+        File.Delete(dir & "/a") : File.Delete(dir & "/b")
+        Dim socat = Process.Start(New ProcessStartInfo("socat", "-d -d pty,raw,echo=0,link=" & dir & "/a pty,raw,echo=0,link=" & dir & "/b") With {.UseShellExecute = False, .RedirectStandardError = True})
+        Try
+            Do Until socat.StandardError.ReadLine().Contains("starting data transfer loop")  ' both ends are set up
+            Loop
+            ' Mono's FileStream sends read bytes back when one stream reads and writes, so there are two.
+            Using port As New IO.Ports.SerialPort(dir & "/a", 115200), far As New FileStream(dir & "/b", FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1),
+                  back As New FileStream(dir & "/b", FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+                Dim lock As New Threading.Thread(Sub()
+                                                     Dim cmd(4) As Byte
+                                                     Try
+                                                         For Each r In replies
+                                                             Dim n = 0
+                                                             Do While n < 5
+                                                                 n += far.Read(cmd, n, 5 - n)
+                                                             Loop
+                                                             If r Is Nothing Then Continue For
+                                                             back.Write(r, 0, r.Length)
+                                                             back.Flush()
+                                                         Next
+                                                     Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException
+                                                     End Try
+                                                 End Sub) With {.IsBackground = True}
+                lock.Start()
+                port.Open()
+                act(port)
+            End Using
+        Finally
+            socat.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Replies_cut_short_or_missing_are_reported_without_ending_or_hanging_the_program()
+        Dim clock = Reply("E"c, &H26, &H12, &H16, &H10, &H20, &H15, &HA1)
+        Ui.LoggedIn(Sub(m)
+                        ' A port that cannot be opened is passed over for the next one.
+                        Assert.True(ConnectInterLock(m.SerialPort, {"/dev/ttyNOPE", "/dev/ttyUSB0"}))
+                        Assert.Equal("接続完了。（/dev/ttyUSB0）", Ui.Shown.Last())
+                        CloseInterLock(m.SerialPort)
+                        OnFakeLock({Reply("v"c).Take(4).ToArray(), Nothing, Reply("t"c, &H26, &H12).Take(8).ToArray(), Nothing,
+                                    Reply("e"c, 0, 2), clock, clock.Take(6).ToArray(),
+                                    Reply("e"c, 0, 2), clock},
+                                   Sub(port)
+                                       ' Version and clock answers too short to read are asked again, then given up.
+                                       Assert.Equal({"", ""}, {GetVer(port), GetDate(port)})
+                                       ' A history record cut short, and a lock that falls silent part way, keep the
+                                       ' records that came whole and say the read failed.
+                                       For Each cut In {1, 2}
+                                           Ui.Shown.Clear()
+                                           GetRireki(port)
+                                           Assert.Equal({"2026/12/16 10:20:15"}, g_Rireki.Select(Function(r) r.REC_DATE))
+                                           Assert.StartsWith(If(cut = 1, "Index", "ドアロックとの通信に失敗しました。"), Ui.Shown.Single())
+                                       Next
+                                   End Sub)
                     End Sub)
     End Sub
 

@@ -8,6 +8,7 @@ Public Class KeyDatabaseTests
     Public Sub Register_a_key_from_the_card_reader_with_a_photo_then_edit_it()
         Dim card = Path.Combine(Path.GetTempPath(), "keydb_card")
         Dim png = Path.Combine(Path.GetTempPath(), "keydb_photo.png")
+        Dim enc = Path.Combine(Path.GetTempPath(), "keydb_encrypted.png")
         Using bmp As New Bitmap(8, 8)
             bmp.SetPixel(1, 1, Color.Red)
             bmp.Save(png, Imaging.ImageFormat.Png)
@@ -16,6 +17,12 @@ Public Class KeyDatabaseTests
         Environment.SetEnvironmentVariable("SONY_IDM_CARD", card)
         Try
             OnDbTab(Sub(m)
+                        ' a backup that failed just before (its error is still in Err) does not stop the photo pick
+                        m.tlsMenuFunc06.PerformClick()
+                        m.txtDataBackup.Text = Path.Combine(Path.GetTempPath(), "il-no-folder")
+                        Ui.Answer("Yes")
+                        Assert.ThrowsAny(Of Exception)(Sub() m.btnDataBackup.PerformClick())
+                        m.tlsMenuFunc04.PerformClick()
                         Dialog(Of frmUserEdit)(Sub(f)
                                                    f.btnRead.PerformClick()
                                                    Assert.Equal("0123456789ABCDEF", f.txtIDm.Text)
@@ -33,6 +40,8 @@ Public Class KeyDatabaseTests
                         Dim sh = m.spdDb.ActiveSheet
                         Assert.Equal({"Suzuki [タグキー]", "0123456789ABCDEF", "2", "7"}, Enumerable.Range(1, 4).Select(Function(c) sh.Cells(0, c).Text))
                         Assert.True(File.Exists(Ui.Dir & "Img/" & sh.Cells(0, 8).Text))
+                        ' an encrypted photo from outside Img (a copy of a stored one) is stored encrypted once
+                        File.Copy(Ui.Dir & "Img/" & sh.Cells(0, 8).Text, enc, True)
                         ' a double click on the row opens it again, loaded from the database
                         Dialog(Of frmUserEdit)(Sub(f)
                                                    Assert.Equal({"Suzuki", "7"}, {f.txtName.Text, f.txtCtrlNo.Text})
@@ -40,15 +49,22 @@ Public Class KeyDatabaseTests
                                                    Assert.NotNull(f.PicPreview.Image)
                                                    Assert.False(f.btnRead.Enabled)
                                                    f.txtName.Text = "Sato"
+                                                   Ui.FileAnswer(enc)
+                                                   f.btnImgSel.PerformClick()
+                                                   Ui.Pump(300)
                                                    f.btnPro_1.PerformClick()
                                                End Sub)
                         Mouse(m.spdDb, 0, 1, True)
                         Assert.Equal("Sato [タグキー]", sh.Cells(0, 1).Text)
-                        Assert.Equal({"新規に登録します。よろしいですか？", "登録が完了しました。", "入力されたカギ情報は既に登録されています。上書きしますか？", "登録が完了しました。"}, Ui.Shown)
+                        Assert.True(DecryptFile(Ui.Dir & "Img/" & sh.Cells(0, 8).Text, png))
+                        Using photo As New Bitmap(png)
+                            Assert.Equal(Color.Red.ToArgb(), photo.GetPixel(1, 1).ToArgb())
+                        End Using
+                        Assert.Equal({"データベースのバックアップを実行します。よろしいですか？", "新規に登録します。よろしいですか？", "登録が完了しました。", "入力されたカギ情報は既に登録されています。上書きしますか？", "登録が完了しました。"}, Ui.Shown)
                     End Sub)
         Finally
             Environment.SetEnvironmentVariable("SONY_IDM_CARD", Nothing)
-            File.Delete(card) : File.Delete(png)
+            File.Delete(card) : File.Delete(png) : File.Delete(enc)
         End Try
     End Sub
 

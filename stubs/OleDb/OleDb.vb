@@ -47,6 +47,12 @@ Namespace Global.System.Data.OleDb
             Close()
         End Sub
 
+        Public ReadOnly Property State As ConnectionState
+            Get
+                Return If(Sqlite Is Nothing, ConnectionState.Closed, ConnectionState.Open)
+            End Get
+        End Property
+
         Public Function CreateCommand() As OleDbCommand
             Return New OleDbCommand("", Me, Nothing)
         End Function
