@@ -100,11 +100,12 @@ Public Module Ui
         Next
     End Sub
 
-    ''' <summary>Runs act on the next open form of type T, inside the modal loop that shows it (once its window
-    ''' exists: before that InvokeRequired is False and act would run on this thread during the form's Load).</summary>
+    ''' <summary>Runs act on the next open form of type T, inside the modal loop that shows it, once it has been
+    ''' shown (Mono pumps messages inside a form's Load, where act would otherwise run before Load ends).</summary>
     Public Sub OnForm(Of T As Form)(act As Action(Of T))
         handlers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
-                     Function(f) TypeOf f Is T AndAlso f.Visible AndAlso f.IsHandleCreated, Sub(f) act(CType(f, T))))
+                     Function(f) TypeOf f Is T AndAlso f.Visible AndAlso CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)),
+                     Sub(f) act(CType(f, T))))
     End Sub
 
     ''' <summary>Answers the next file or folder dialog with path (Nothing cancels it).</summary>
