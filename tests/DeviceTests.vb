@@ -13,6 +13,15 @@ Public Class DeviceTests
         b.PerformClick()
     End Sub
 
+    ''' <summary>Waits up to 5 s for a card to reach the key editor's key box, then checks that it did.</summary>
+    Private Shared Sub KeyBoxShows(f As frmUserEdit, id As String)
+        Dim until = Now.AddSeconds(5)
+        Do While f.txtIDm.Text <> id AndAlso Now < until
+            Ui.Pump(50)
+        Loop
+        Assert.Equal(id, f.txtIDm.Text)
+    End Sub
+
     Private Shared Function Rows(s As FarPoint.Win.Spread.SheetView, ParamArray cols As Integer()) As List(Of String)
         Return Enumerable.Range(0, s.RowCount).Select(Function(r) String.Join("|", cols.Select(Function(c) s.Cells(r, c).Text))).ToList()
     End Function
@@ -133,25 +142,16 @@ Public Class DeviceTests
                                                           Dev("card", "off")
                                                           Assert.Equal("00112233445566FF", f.txtIDm.Text)
                                                           ' a card frame that comes in two pieces is read once it is whole
-                                                          Dim frame As Byte() = {2, 9, Asc("F"), 0, 0, 0, 0, 0, 0, &H12, &H34, 0, 3}
-                                                          frame(11) = CByte(frame.Skip(2).Take(9).Aggregate(0, Function(x, y) x Xor y))
+                                                          Dim frame = Packet(CByte(Asc("F")), 0, 0, 0, 0, 0, 0, &H12, &H34)
                                                           Using line As New FileStream(If(Environment.GetEnvironmentVariable("DOORLOCK_DIR"), "/tmp/doorlock") & "/pty", FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
                                                               line.Write(frame, 0, 5)
                                                               line.Flush()
                                                               Ui.Pump(200)
                                                               line.Write(frame, 5, 8)
                                                           End Using
-                                                          Dim until = Now.AddSeconds(5)
-                                                          Do While f.txtIDm.Text <> "0000000000001234" AndAlso Now < until
-                                                              Ui.Pump(50)
-                                                          Loop
-                                                          Assert.Equal("0000000000001234", f.txtIDm.Text)
+                                                          KeyBoxShows(f, "0000000000001234")
                                                           Dev("touch", C)
-                                                          until = Now.AddSeconds(5)
-                                                          Do While f.txtIDm.Text <> C AndAlso Now < until
-                                                              Ui.Pump(50)
-                                                          Loop
-                                                          Assert.Equal(C, f.txtIDm.Text)
+                                                          KeyBoxShows(f, C)
                                                           f.txtName.Text = "Hanako"
                                                           f.cmbRank.SelectedIndex = 1
                                                           f.txtCtrlNo.Text = "7"
@@ -198,10 +198,14 @@ Public Class DeviceTests
                     End Sub)
     End Sub
 
-    ''' <summary>A frame as the lock sends it: 02, length, "A", the command's code, data, xor, 03.</summary>
+    ''' <summary>A frame as the lock sends it: 02, length, body, xor of the body, 03.</summary>
+    Private Shared Function Packet(ParamArray body As Byte()) As Byte()
+        Return {CByte(2), CByte(body.Length)}.Concat(body).Concat({body.Aggregate(CByte(0), Function(x, y) x Xor y), CByte(3)}).ToArray()
+    End Function
+
+    ''' <summary>The lock's answer to a command: "A", the command's code, its data.</summary>
     Private Shared Function Reply(code As Char, ParamArray data As Byte()) As Byte()
-        Dim body = {CByte(Asc("A")), CByte(Asc(code))}.Concat(data).ToArray()
-        Return {CByte(2), CByte(body.Length)}.Concat(body).Concat({body.Aggregate(CByte(0), Function(x, b) x Xor b), CByte(3)}).ToArray()
+        Return Packet({CByte(Asc("A")), CByte(Asc(code))}.Concat(data).ToArray())
     End Function
 
     ''' <summary>Plays a lock on a line of its own (a second socat pair): each command the program sends is
