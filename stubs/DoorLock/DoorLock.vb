@@ -1,4 +1,4 @@
-' Stand-in for the door lock on the far side of the serial line (mdlMain.2.vb ConnectInterLock ..
+' Stand-in for the door lock on the far side of the serial line (mdlMain.Functions.vb ConnectInterLock ..
 ' UpdIdmInfo, and the "F" card frames frmUserEdit's Timer reads). Written from what that code sends
 ' and parses; see stubs/devices.sh for how it is started.
 '
