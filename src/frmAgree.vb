@@ -87,7 +87,7 @@ Public Class frmAgree
     Private Function ReadTxt() As String
 
         ' g_PathName must end with a path separator; the file is decoded as Shift_JIS.
-        Dim Reader As New System.IO.StreamReader(g_PathName & "agree.txt", System.Text.Encoding.GetEncoding("Shift_Jis"))
+        Dim Reader As New System.IO.StreamReader(g_PathName & g_AgreeFileName, System.Text.Encoding.GetEncoding("Shift_Jis"))
         Dim msgtext As String
 
         ReadTxt = ""

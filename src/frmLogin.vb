@@ -57,14 +57,14 @@ Public Class frmLogin
 
         If Me.txtUserId.Text.Trim.Length = 0 Then
             '未入力メッセージ
-            OutputMESSAGE(1, {"ユーザーID"})
+            OutputMESSAGE(INT_MESSAGE_SEQ_1, {"ユーザーID"})
             Me.txtUserId.Focus()
             Exit Sub
         End If
 
         If Me.txtPassword.Text.Trim.Length = 0 Then
             '未入力メッセージ
-            OutputMESSAGE(1, {"パスワード"})
+            OutputMESSAGE(INT_MESSAGE_SEQ_1, {"パスワード"})
             Me.txtPassword.Focus()
             Exit Sub
         End If
@@ -114,14 +114,14 @@ Public Class frmLogin
                     wBln = True
                 Else
                     'パスワードがマスタの内容と一致しない
-                    OutputMESSAGE(34, {"パスワード"})
+                    OutputMESSAGE(INT_MESSAGE_SEQ_34, {"パスワード"})
                     wBln = False
                     Me.txtPassword.Focus()
                 End If
             End With
         Else
             'レコードがない場合
-            OutputMESSAGE(35, {"ユーザー"})
+            OutputMESSAGE(INT_MESSAGE_SEQ_35, {"ユーザー"})
             Me.txtUserId.Focus()
         End If
 

@@ -30,7 +30,7 @@ Partial Public Class frmMain
                 If .Cells(intRow, 1).Text = "0000" Then
                     ReDim strMessageInfo(0)
                     strMessageInfo(0) = "初期ドアロック"
-                    OutputMESSAGE(6, strMessageInfo)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_6, strMessageInfo)
                     Exit Sub
                 End If
 
@@ -38,14 +38,14 @@ Partial Public Class frmMain
                 If .Cells(intRow, 0).Text = "○" Then
                     ReDim strMessageInfo(0)
                     strMessageInfo(0) = "接続中のドアロック"
-                    OutputMESSAGE(6, strMessageInfo)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_6, strMessageInfo)
                     Exit Sub
                 End If
 
                 '削除確認ダイアログを表示する
                 ReDim strMessageInfo(0)
                 strMessageInfo(0) = "ドアロックＩＤ「" & .Cells(intRow, 1).Text & "」"
-                If OutputMESSAGE(8, strMessageInfo) = DialogResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_8, strMessageInfo) = DialogResult.No Then
                     Exit Sub
                 End If
 
@@ -72,7 +72,7 @@ Partial Public Class frmMain
 
                 ReDim strMessageInfo(0)
                 strMessageInfo(0) = "削除"
-                OutputMESSAGE(3, strMessageInfo)
+                OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessageInfo)
             End With
 
         Catch ex As Exception
@@ -223,7 +223,7 @@ Partial Public Class frmMain
                 Dim strMessage(0) As String
                 '「ドアロックID変更」の文字列
                 strMessage(0) = "ドアロックID"
-                OutputMESSAGE(1, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 Me.numNewDLId.Focus()
                 Exit Sub
             End If
@@ -233,7 +233,7 @@ Partial Public Class frmMain
                 Dim strMessage(0) As String
                 strMessage(0) = "ドアロック名称"
 
-                OutputMESSAGE(1, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 Me.txtNewDLName.Focus()
                 Exit Sub
             End If
@@ -243,7 +243,7 @@ Partial Public Class frmMain
                 Dim strMessage(1) As String
                 strMessage(0) = "ドアロック名称"
                 strMessage(1) = "「'」"
-                OutputMESSAGE(47, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_47, strMessage)
                 Me.txtNewDLName.Focus()
                 Exit Sub
             End If
@@ -271,7 +271,7 @@ Partial Public Class frmMain
                     If Me.numNewDLId.Text = .Cells(intRow_Cnt, 1).Text Then
                         Dim strMessage(0) As String
                         strMessage(0) = "入力されたドアロックID"    'ドアロックID,既にリストに存在します。
-                        If OutputMESSAGE(4, strMessage) = DialogResult.No Then
+                        If OutputMESSAGE(INT_MESSAGE_SEQ_4, strMessage) = DialogResult.No Then
                             txtDLId.Focus()
                             Exit Sub
                         End If
@@ -314,7 +314,7 @@ Partial Public Class frmMain
                 If UpdDlID(Me.SerialPort, Me.numNewDLId.Text) = False Then
                     Dim strMessage(0) As String
                     strMessage(0) = "ドアロックID"  '変更できませんでした。
-                    OutputMESSAGE(10, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                     RollbackTransaction()
                     Me.Close()
                     Exit Sub
@@ -327,7 +327,7 @@ Partial Public Class frmMain
                 strMessage(0) = "ドアロックID"    'ドアロックID,の新規レコードを追加しますか？
                 ' The transaction is already open at this point, so answering No must roll it back
                 ' even though nothing has been written yet.
-                If OutputMESSAGE(11, strMessage) = DialogResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_11, strMessage) = DialogResult.No Then
                     RollbackTransaction()
                     Exit Sub
                 End If
@@ -348,7 +348,7 @@ Partial Public Class frmMain
                 If UpdDlID(Me.SerialPort, Me.numNewDLId.Text) = False Then
                     Dim strMessage2(0) As String
                     strMessage2(0) = "ドアロックID"  '変更できませんでした。
-                    OutputMESSAGE(10, strMessage2)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage2)
                     RollbackTransaction()
                     Me.Close()
                     Exit Sub
@@ -406,7 +406,7 @@ Partial Public Class frmMain
 
             Dim strResult(0) As String
             strResult(0) = "ドアロックIDの変更"
-            OutputMESSAGE(3, strResult)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, strResult)
         Catch ex As Exception
             Throw ex
         Finally
@@ -432,7 +432,7 @@ Partial Public Class frmMain
             If Me.datNewDate.Text.Trim.Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "設定時刻"
-                OutputMESSAGE(1, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 Me.datNewDate.Focus()
                 Exit Sub
             End If
@@ -441,7 +441,7 @@ Partial Public Class frmMain
             If IsDate(Me.datNewDate.Text) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "設定時刻"
-                OutputMESSAGE(12, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_12, strMessage)
                 Me.datNewDate.Focus()
                 Exit Sub
             End If
@@ -451,7 +451,7 @@ Partial Public Class frmMain
                 Dim strMessage(1) As String
                 strMessage(0) = "設定時刻に"
                 strMessage(1) = "「2000年01月01日 00:00:00」～「2099年12月31日 23:59:59」までの値を"
-                OutputMESSAGE(36, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_36, strMessage)
                 Me.datNewDate.Focus()
                 Exit Sub
             End If
@@ -459,7 +459,7 @@ Partial Public Class frmMain
             '確認ダイアログを表示
             Dim obj(0) As String
             obj(0) = "設定時刻"
-            If OutputMESSAGE(11, obj) = DialogResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_11, obj) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -476,7 +476,7 @@ Partial Public Class frmMain
             If UpdTime(Me.SerialPort, Me.datNewDate.Text) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "設定時刻"  '設定時刻,変更できませんでした。
-                OutputMESSAGE(10, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                 Me.TimerDlDate.Enabled = True
                 Exit Sub
             End If
@@ -496,7 +496,7 @@ Partial Public Class frmMain
 
             ReDim obj(0)
             obj(0) = "設定時刻の変更"
-            OutputMESSAGE(3, obj)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, obj)
         Catch ex As Exception
             Throw ex
         Finally
@@ -568,7 +568,7 @@ Partial Public Class frmMain
             If Me.txtNewMPwd.Text.Trim.Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "管理者パスワード"
-                OutputMESSAGE(1, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 Me.txtNewMPwd.Focus()
                 Exit Sub
             End If
@@ -577,7 +577,7 @@ Partial Public Class frmMain
             If Me.txtNewMPwd.Text = Me.txtMPwd.Text Then
                 Dim strMessage(0) As String
                 strMessage(0) = "管理者パスワード"
-                OutputMESSAGE(13, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_13, strMessage)
                 Me.txtNewMPwd.Focus()
                 Exit Sub
             End If
@@ -587,7 +587,7 @@ Partial Public Class frmMain
                 Dim strMessage(1) As String
                 strMessage(0) = "管理者パスワード"
                 strMessage(1) = "半角数字"
-                OutputMESSAGE(14, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_14, strMessage)
                 Me.txtNewMPwd.Focus()
                 Exit Sub
             End If
@@ -598,7 +598,7 @@ Partial Public Class frmMain
                 strMessage(0) = "管理者パスワード"
                 strMessage(1) = "4桁"
                 strMessage(2) = "12桁"
-                OutputMESSAGE(39, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_39, strMessage)
                 Me.txtNewMPwd.Focus()
                 Exit Sub
             End If
@@ -607,7 +607,7 @@ Partial Public Class frmMain
             If Me.txtNewMPwd.Text = "5678" Then
                 Dim strMessage(0) As String
                 strMessage(0) = "入力されたパスワード"
-                OutputMESSAGE(2, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_2, strMessage)
                 Me.txtNewMPwd.Focus()
                 Exit Sub
             End If
@@ -615,7 +615,7 @@ Partial Public Class frmMain
             '確認ダイアログを表示
             Dim obj(0) As String
             obj(0) = "管理者パスワード"
-            If OutputMESSAGE(11, obj) = DialogResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_11, obj) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -626,7 +626,7 @@ Partial Public Class frmMain
             If UpdMastPass(Me.SerialPort, Me.txtNewMPwd.Text) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "管理者パスワード"  '管理者パスワード,変更できませんでした。
-                OutputMESSAGE(10, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                 Exit Sub
             End If
 
@@ -642,7 +642,7 @@ Partial Public Class frmMain
 
             ReDim obj(0)
             obj(0) = "管理者パスワードの変更"
-            OutputMESSAGE(3, obj)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, obj)
         Catch ex As Exception
             Throw ex
         Finally
@@ -666,7 +666,7 @@ Partial Public Class frmMain
             If Me.txtNewUPwd.Text.Trim.Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "使用者パスワード"
-                OutputMESSAGE(1, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 Me.txtNewUPwd.Focus()
                 Exit Sub
             End If
@@ -675,7 +675,7 @@ Partial Public Class frmMain
             If Me.txtNewUPwd.Text = Me.txtUPwd.Text Then
                 Dim strMessage(0) As String
                 strMessage(0) = "使用者パスワード"
-                OutputMESSAGE(13, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_13, strMessage)
                 Me.txtNewUPwd.Focus()
                 Exit Sub
             End If
@@ -685,7 +685,7 @@ Partial Public Class frmMain
                 Dim strMessage(1) As String
                 strMessage(0) = "使用者パスワード"
                 strMessage(1) = "半角数字"
-                OutputMESSAGE(14, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_14, strMessage)
                 Me.txtNewUPwd.Focus()
                 Exit Sub
             End If
@@ -696,7 +696,7 @@ Partial Public Class frmMain
                 strMessage(0) = "使用者パスワード"
                 strMessage(1) = "4桁"
                 strMessage(2) = "12桁"
-                OutputMESSAGE(39, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_39, strMessage)
                 Me.txtNewUPwd.Focus()
                 Exit Sub
             End If
@@ -705,7 +705,7 @@ Partial Public Class frmMain
             If Me.txtNewUPwd.Text = "1234" Then
                 Dim strMessage(0) As String
                 strMessage(0) = "入力されたパスワード"
-                OutputMESSAGE(2, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_2, strMessage)
                 Me.txtNewUPwd.Focus()
                 Exit Sub
             End If
@@ -714,7 +714,7 @@ Partial Public Class frmMain
             '確認ダイアログを表示
             Dim obj(0) As String
             obj(0) = "使用者パスワード"
-            If OutputMESSAGE(11, obj) = DialogResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_11, obj) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -725,7 +725,7 @@ Partial Public Class frmMain
             If UpdUserPass(Me.SerialPort, Me.txtNewUPwd.Text) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "使用者パスワード"  '使用者パスワード,変更できませんでした。
-                OutputMESSAGE(10, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                 Exit Sub
             End If
 
@@ -737,7 +737,7 @@ Partial Public Class frmMain
 
             ReDim obj(0)
             obj(0) = "使用者パスワードの変更"
-            OutputMESSAGE(3, obj)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, obj)
         Catch ex As Exception
             Throw ex
         Finally
@@ -761,7 +761,7 @@ Partial Public Class frmMain
             If Me.cmbNewMode.Text = "" Then
                 Dim strMessage(0) As String
                 strMessage(0) = "新しいモード"
-                OutputMESSAGE(38, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_38, strMessage)
                 Me.cmbNewMode.Focus()
                 Exit Sub
             End If
@@ -772,7 +772,7 @@ Partial Public Class frmMain
                 If Me.txtNewMPwd2.Text.Trim.Length = 0 Then
                     Dim strMessage(0) As String
                     strMessage(0) = "管理者パスワード"
-                    OutputMESSAGE(1, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                     Me.txtNewMPwd2.Focus()
                     Exit Sub
                 End If
@@ -785,7 +785,7 @@ Partial Public Class frmMain
                     Dim strMessage(1) As String
                     strMessage(0) = "管理者パスワード"
                     strMessage(1) = "半角数字"
-                    OutputMESSAGE(14, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_14, strMessage)
                     Me.txtNewMPwd2.Focus()
                     Exit Sub
                 End If
@@ -799,7 +799,7 @@ Partial Public Class frmMain
                     strMessage(0) = "管理者パスワード"
                     strMessage(1) = "4桁"
                     strMessage(2) = "12桁"
-                    OutputMESSAGE(39, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_39, strMessage)
                     Me.txtNewMPwd2.Focus()
                     Exit Sub
                 End If
@@ -811,14 +811,14 @@ Partial Public Class frmMain
                 If Me.txtNewMPwd2.Text = "5678" Then
                     Dim strMessage(0) As String
                     strMessage(0) = "入力されたパスワード"
-                    OutputMESSAGE(2, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_2, strMessage)
                     Me.txtNewMPwd2.Focus()
                     Exit Sub
                 End If
             End If
 
             '確認ダイアログを表示
-            If OutputMESSAGE(15, Nothing) = DialogResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_15, Nothing) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -829,14 +829,14 @@ Partial Public Class frmMain
             If InitDl(Me.SerialPort) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "モード"
-                OutputMESSAGE(17, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_17, strMessage)
                 Exit Sub
             End If
 
             If UpdMode(Me.SerialPort, Me.cmbNewMode.SelectedIndex) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "モード"  'モード,変更できませんでした。
-                OutputMESSAGE(10, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                 Exit Sub
             End If
 
@@ -845,7 +845,7 @@ Partial Public Class frmMain
                 If UpdMastPass(Me.SerialPort, txtNewMPwd2.Text) = False Then
                     Dim strMessage(0) As String
                     strMessage(0) = "モード"  'モード,変更できませんでした。
-                    OutputMESSAGE(10, strMessage)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_10, strMessage)
                     Exit Sub
                 End If
             End If
@@ -878,7 +878,7 @@ Partial Public Class frmMain
 
             Dim strResult(0) As String
             strResult(0) = "モードの変更"
-            OutputMESSAGE(3, strResult)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, strResult)
         Catch ex As Exception
             Throw ex
         Finally
@@ -899,7 +899,7 @@ Partial Public Class frmMain
 
         Try
             '確認ダイアログを表示
-            If OutputMESSAGE(16, Nothing) = DialogResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_16, Nothing) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -910,7 +910,7 @@ Partial Public Class frmMain
             If InitDl(Me.SerialPort) = False Then
                 Dim strMessage(0) As String
                 strMessage(0) = "ドアロック情報"
-                OutputMESSAGE(17, strMessage)
+                OutputMESSAGE(INT_MESSAGE_SEQ_17, strMessage)
                 RollbackTransaction()
                 Exit Sub
             End If
@@ -923,7 +923,7 @@ Partial Public Class frmMain
             strResult(0) = "ドアロック情報の初期化"
             ' The lock is reset and both info tabs are reloaded before the success message is
             ' shown.
-            OutputMESSAGE(3, strResult)
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, strResult)
         Catch ex As Exception
             Throw ex
         Finally

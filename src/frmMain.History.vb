@@ -15,7 +15,7 @@ Partial Public Class frmMain
             Call GetRireki(SerialPort)
 
             If g_Rireki Is Nothing Then
-                OutputMESSAGE(18, {"最新の履歴"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_18, {"最新の履歴"})
                 Exit Sub
             End If
 
@@ -100,7 +100,7 @@ Partial Public Class frmMain
 
             lblStatus.Text = "100%"
 
-            OutputMESSAGE(19)
+            OutputMESSAGE(INT_MESSAGE_SEQ_19)
 
         Catch ex As Exception
             Throw ex
@@ -131,12 +131,12 @@ Partial Public Class frmMain
         Try
 
             If txtNameRirekiJkn.Text.IndexOf("'") >= 0 Then
-                OutputMESSAGE(47, {"氏名", "「'」"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_47, {"氏名", "「'」"})
                 txtNameRirekiJkn.Focus()
                 Exit Sub
             End If
             If txtIdmRirekiJkn.Text.IndexOf("'") >= 0 Then
-                OutputMESSAGE(47, {"カギ情報", "「'」"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_47, {"カギ情報", "「'」"})
                 txtIdmRirekiJkn.Focus()
                 Exit Sub
             End If
@@ -146,7 +146,7 @@ Partial Public Class frmMain
 
                 If (Not datCondDate1.Value Is Nothing) AndAlso (Not datCondDate2.Value Is Nothing) Then
                     If datCondDate1.Value > datCondDate2.Value Then
-                        OutputMESSAGE(20, {"検索終了日付", "検索開始日付", "未来"})
+                        OutputMESSAGE(INT_MESSAGE_SEQ_20, {"検索終了日付", "検索開始日付", "未来"})
                         datCondDate2.Focus()
                         Exit Sub
                     End If
@@ -176,7 +176,7 @@ Partial Public Class frmMain
 
                 If (Not datCondTime1.Value Is Nothing) AndAlso (Not datCondTime2.Value Is Nothing) Then
                     If datCondTime1.Value > datCondTime2.Value Then
-                        OutputMESSAGE(20, {"検索終了時刻", "検索開始時刻", "未来"})
+                        OutputMESSAGE(INT_MESSAGE_SEQ_20, {"検索終了時刻", "検索開始時刻", "未来"})
                         datCondTime2.Focus()
                         Exit Sub
                     End If
@@ -272,7 +272,7 @@ Partial Public Class frmMain
 
                 If dtbRireki.Rows.Count = 0 Then
                     'データがありませんでした。
-                    OutputMESSAGE(18, {"検索条件に該当するデータ"})
+                    OutputMESSAGE(INT_MESSAGE_SEQ_18, {"検索条件に該当するデータ"})
                     Exit Sub
                 End If
 
@@ -299,13 +299,13 @@ Partial Public Class frmMain
                 Next
 
                 'データがありました。　表示されているデータを確認してください。
-                OutputMESSAGE(21, {dtbRireki.Rows.Count.ToString})
+                OutputMESSAGE(INT_MESSAGE_SEQ_21, {dtbRireki.Rows.Count.ToString})
 
             End With
 
         Catch ex As Exception
             If Err.Number = 5 Then
-                OutputMESSAGE(18, {"検索条件に該当するデータ"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_18, {"検索条件に該当するデータ"})
             Else
                 Throw ex
             End If
@@ -321,11 +321,11 @@ Partial Public Class frmMain
 
             If Me.spdRefer.ActiveSheet.RowCount = 0 Then
                 'クリアするデータがありません。
-                OutputMESSAGE(23, {"クリア"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_23, {"クリア"})
                 Exit Sub
             End If
 
-            If OutputMESSAGE(22) = Windows.Forms.DialogResult.Yes Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_22) = Windows.Forms.DialogResult.Yes Then
                 Me.spdRefer.ActiveSheet.RowCount = 0
             End If
 
@@ -444,7 +444,7 @@ Partial Public Class frmMain
                     With spdRefer.ActiveSheet
 
                         If .RowCount = 0 Then
-                            OutputMESSAGE(18, {"取り込める履歴データ"})
+                            OutputMESSAGE(INT_MESSAGE_SEQ_18, {"取り込める履歴データ"})
                             Exit Sub
                         End If
 
@@ -509,7 +509,7 @@ Partial Public Class frmMain
                         lblStatus.Text = "100%"
 
                         'OKメッセージを表示
-                        OutputMESSAGE(3, {"履歴ファイルの取込み"})
+                        OutputMESSAGE(INT_MESSAGE_SEQ_3, {"履歴ファイルの取込み"})
 
                     End With
                 End If
@@ -536,7 +536,7 @@ Partial Public Class frmMain
         Try
             If Me.spdRefer.ActiveSheet.RowCount = 0 Then
                 '出力するデータがありません。
-                OutputMESSAGE(23, {"出力"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_23, {"出力"})
                 Exit Sub
             End If
 
@@ -554,7 +554,7 @@ Partial Public Class frmMain
                     spdRefer.ActiveSheet.Columns(8).Visible = False
 
                     'OKメッセージを表示
-                    OutputMESSAGE(3, {"履歴ファイルの出力"})
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, {"履歴ファイルの出力"})
 
                 End If
             End With
@@ -563,9 +563,9 @@ Partial Public Class frmMain
             spdRefer.ActiveSheet.Columns(8).Visible = False
 
             If Err.Number = 57 Then
-                OutputMESSAGE(43)
+                OutputMESSAGE(INT_MESSAGE_SEQ_43)
             ElseIf Err.Number = 5 Then
-                OutputMESSAGE(44)
+                OutputMESSAGE(INT_MESSAGE_SEQ_44)
             Else
                 Throw ex
             End If

@@ -23,7 +23,7 @@ Partial Public Class frmMain
             ' The empty check must come before the range below. With no rows, that range would end
             ' at row -1.
             If spdRefer.ActiveSheet.RowCount = 0 Then
-                OutputMESSAGE(23, mMsgInfo)    '対象データがない場合、メッセージ出力
+                OutputMESSAGE(INT_MESSAGE_SEQ_23, mMsgInfo)    '対象データがない場合、メッセージ出力
                 Exit Sub
             End If
 
@@ -93,7 +93,7 @@ Partial Public Class frmMain
                             mMsgInfo2(0) = "出力するファイルの拡張子"
                             mMsgInfo2(1) = "「.xls」または「.csv」を"
 
-                            OutputMESSAGE(36, mMsgInfo2)    '業務エラー
+                            OutputMESSAGE(INT_MESSAGE_SEQ_36, mMsgInfo2)    '業務エラー
                             Exit Sub
                     End Select
 
@@ -101,7 +101,7 @@ Partial Public Class frmMain
 
                     mMsgInfo_Save(0) = "ファイル出力"
 
-                    OutputMESSAGE(3, mMsgInfo_Save)    '一般メッセージ
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, mMsgInfo_Save)    '一般メッセージ
 
                 End If
             End With
@@ -112,13 +112,13 @@ Partial Public Class frmMain
             ' exceptions give 5. These two become messages 43 and 44, and any other error is
             ' thrown on.
             If Err.Number = 57 Then
-                Call OutputMESSAGE(43, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_43, Nothing)  'システムエラー
 
                 Exit Sub
 
             ElseIf Err.Number = 5 Then
                 ' ファイル操作に失敗した場合
-                Call OutputMESSAGE(44, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_44, Nothing)  'システムエラー
                 Exit Sub
             Else
                 ' "プログラムエラーが発生した"以外のエラーはシステムエラー
@@ -137,7 +137,7 @@ Partial Public Class frmMain
                     Dim mMsgInfo(0) As String
                     mMsgInfo(0) = "印刷"
 
-                    OutputMESSAGE(23, mMsgInfo)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_23, mMsgInfo)
                     Exit Sub
                 End If
 
@@ -145,7 +145,7 @@ Partial Public Class frmMain
 
                 mMsgInfo_Print(0) = "印刷"
                 ' Answering No to the confirmation ends without printing.
-                If OutputMESSAGE(32, mMsgInfo_Print) = MsgBoxResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_32, mMsgInfo_Print) = MsgBoxResult.No Then
                     Exit Sub
                 End If
 
@@ -286,7 +286,7 @@ Partial Public Class frmMain
                     Dim mMsgInfo_SearchMsg(0) As String
 
                     mMsgInfo_SearchMsg(0) = "検索条件に該当するデータ"
-                    OutputMESSAGE(18, mMsgInfo_SearchMsg)   '画面表示
+                    OutputMESSAGE(INT_MESSAGE_SEQ_18, mMsgInfo_SearchMsg)   '画面表示
                 End If
             End If
 
@@ -295,7 +295,7 @@ Partial Public Class frmMain
                 Dim mMsgInfo_SearchMsg(0) As String
 
                 mMsgInfo_SearchMsg(0) = "検索条件に該当するデータ"
-                OutputMESSAGE(18, mMsgInfo_SearchMsg)   '画面表示
+                OutputMESSAGE(INT_MESSAGE_SEQ_18, mMsgInfo_SearchMsg)   '画面表示
             Else
                 '例外の場合は例外をスロー
                 Throw ex
@@ -432,7 +432,7 @@ Partial Public Class frmMain
                 ' With no checked rows, nothing is offered for saving.
                 If spdDb_Taihi.ActiveSheet.RowCount = 0 Then
                     'データが無い場合、メッセージを表示
-                    OutputMESSAGE(24, Nothing)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_24, Nothing)
                     Exit Sub
                 End If
             End With
@@ -450,7 +450,7 @@ Partial Public Class frmMain
 
                     mMsgInfo_Save(0) = "ファイルの保存"
 
-                    OutputMESSAGE(3, mMsgInfo_Save)    '一般メッセージ
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, mMsgInfo_Save)    '一般メッセージ
 
                 End If
             End With
@@ -458,13 +458,13 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             If Err.Number = 57 Then
-                Call OutputMESSAGE(43, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_43, Nothing)  'システムエラー
 
                 Exit Sub
 
             ElseIf Err.Number = 5 Then
                 ' ファイル操作に失敗した場合
-                Call OutputMESSAGE(44, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_44, Nothing)  'システムエラー
                 Exit Sub
             Else
                 ' "プログラムエラーが発生した"以外のエラーはシステムエラー
@@ -640,7 +640,7 @@ Partial Public Class frmMain
                     Dim mMsgInfoImport(0) As String
 
                     mMsgInfoImport(0) = "ファイルからの表示"
-                    OutputMESSAGE(3, mMsgInfoImport)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, mMsgInfoImport)
 
                 End If
             End With
@@ -687,7 +687,7 @@ Partial Public Class frmMain
 
                 If spdDb_Taihi.ActiveSheet.RowCount = 0 Then
                     'データが無い場合、メッセージを表示
-                    OutputMESSAGE(24, Nothing)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_24, Nothing)
                     Exit Sub
                 End If
             End With
@@ -728,7 +728,7 @@ Partial Public Class frmMain
                             mMsgInfo2(0) = "出力するファイルの拡張子"
                             mMsgInfo2(1) = "「.xls」または「.csv」を"
 
-                            OutputMESSAGE(36, mMsgInfo2)    '業務エラー
+                            OutputMESSAGE(INT_MESSAGE_SEQ_36, mMsgInfo2)    '業務エラー
                             Exit Sub
                     End Select
 
@@ -737,20 +737,20 @@ Partial Public Class frmMain
 
                     mMsgInfo_Save(0) = "ファイル出力"
 
-                    OutputMESSAGE(3, mMsgInfo_Save)    '一般メッセージ
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, mMsgInfo_Save)    '一般メッセージ
 
                 End If
             End With
 
         Catch ex As Exception
             If Err.Number = 57 Then
-                Call OutputMESSAGE(43, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_43, Nothing)  'システムエラー
 
                 Exit Sub
 
             ElseIf Err.Number = 5 Then
                 ' ファイル操作に失敗した場合
-                Call OutputMESSAGE(44, Nothing)  'システムエラー
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_44, Nothing)  'システムエラー
                 Exit Sub
             Else
                 ' "プログラムエラーが発生した"以外のエラーはシステムエラー

@@ -50,7 +50,7 @@ Partial Public Class frmMain
 
             '印刷シートの行数が0の場合
             If spdDb_Taihi.ActiveSheet.RowCount = 0 Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
@@ -59,7 +59,7 @@ Partial Public Class frmMain
             Dim SheetView As FarPoint.Win.Spread.SheetView = spdDb_Taihi.ActiveSheet
 
             ' A return of 7 (vbNo) cancels. The copied rows stay on the print sheet.
-            If OutputMESSAGE(32, "チェックされた行の印刷") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_32, "チェックされた行の印刷") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -124,11 +124,11 @@ Partial Public Class frmMain
 
             'チェックの入った行がなかったら抜ける
             If blnFlg = False Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
-            If OutputMESSAGE(46) = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_46) = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -188,7 +188,7 @@ Partial Public Class frmMain
             chkSpdDbAll.Checked = False
 
             'メッセージ
-            Call OutputMESSAGE(26)
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_26)
             objSheet = Nothing
 
 
@@ -247,11 +247,11 @@ Partial Public Class frmMain
 
             'チェックの入った行がなかったら抜ける
             If blnFlg = False Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
-            If OutputMESSAGE(25, "リストに反映") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_25, "リストに反映") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -323,7 +323,7 @@ Partial Public Class frmMain
             Call SearchSpdEditList("", 0)
 
             'メッセージ
-            Call OutputMESSAGE(3, "リストへの反映")
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "リストへの反映")
 
 
             objSheet = Nothing
@@ -354,11 +354,11 @@ Partial Public Class frmMain
             Next intCnt
 
             If blnFlg = False Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
-            If OutputMESSAGE(25, "データベースに反映") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_25, "データベースに反映") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -416,7 +416,7 @@ Partial Public Class frmMain
             Call SearchSpdDb(g_SearchSpdDbWhere)
 
             'メッセージ
-            Call OutputMESSAGE(3, "データベースへの反映")
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "データベースへの反映")
 
 
             objSheet = Nothing
@@ -439,7 +439,7 @@ Partial Public Class frmMain
 
         Try
 
-            If OutputMESSAGE(32, "ドアロックよりダウンロード") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_32, "ドアロックよりダウンロード") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -498,7 +498,7 @@ Partial Public Class frmMain
             Me.lblStatus.Text = "100%"
 
             'メッセージ
-            Call OutputMESSAGE(3, "ドアロックよりダウンロード")
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "ドアロックよりダウンロード")
 
         Catch ex As Exception
             RollbackTransaction()
@@ -551,7 +551,7 @@ Partial Public Class frmMain
 
             '出力シートの行数が0の場合
             If Me.spdEditList_taihi.ActiveSheet.RowCount = 0 Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
@@ -567,7 +567,7 @@ Partial Public Class frmMain
                     spdEditList_taihi.SaveExcel(strPath)
                     Call SaveEncryptFile(strPath)
 
-                    Call OutputMESSAGE(3, "ファイルの保存")
+                    Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "ファイルの保存")
                 End If
             End With
 
@@ -576,10 +576,10 @@ Partial Public Class frmMain
             ' Err carries the caught exception's VB error number: 57 for an I/O failure, 5 for an
             ' invalid argument. Each gets its own message. Any other error is rethrown.
             If Err.Number = 57 Then
-                Call OutputMESSAGE(43)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_43)
                 Exit Sub
             ElseIf Err.Number = 5 Then
-                Call OutputMESSAGE(44)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_44)
                 Exit Sub
             End If
 
@@ -704,7 +704,7 @@ Partial Public Class frmMain
                     Call SearchSpdEditList("", 0)
 
                     'メッセージ
-                    Call OutputMESSAGE(3, "ファイルからの表示")
+                    Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "ファイルからの表示")
 
                 End If
 
@@ -738,11 +738,11 @@ Partial Public Class frmMain
             Next intCnt
 
             If blnFlg = False Then
-                Call OutputMESSAGE(24)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24)
                 Exit Sub
             End If
 
-            If OutputMESSAGE(25, "削除") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_25, "削除") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -777,7 +777,7 @@ Partial Public Class frmMain
             Me.chkSpdEditListAll.Checked = False
 
             'メッセージ
-            Call OutputMESSAGE(26, "削除")
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_26, "削除")
 
 
             objSheet = Nothing
@@ -805,7 +805,7 @@ Partial Public Class frmMain
                 Exit Sub
             End If
 
-            If OutputMESSAGE(32, "管理番号の自動採番") = 7 Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_32, "管理番号の自動採番") = DialogResult.No Then
                 Exit Sub
             End If
 
@@ -845,7 +845,7 @@ Partial Public Class frmMain
             Call SaveDBEditList()
 
             'メッセージ
-            Call OutputMESSAGE(3, "管理番号の自動採番")
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, "管理番号の自動採番")
 
         Catch ex As Exception
             Throw ex

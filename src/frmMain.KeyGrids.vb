@@ -33,9 +33,9 @@ Partial Public Class frmMain
                     ' The combo value is written as its label, so the file shows the card type and
                     ' not 0 or 1.
                     If l_SheetView.Cells(intRetRow, 2).Value = 0 Then
-                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = "ユーザーカード"
+                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = STR_RANKNAME_USER
                     Else
-                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = "Ｍカード"
+                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = STR_RANKNAME_MST
                     End If
                     Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 3).Text = l_SheetView.Cells(intRetRow, 3).Text
                     Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 4).Text = l_SheetView.Cells(intRetRow, 4).Text
@@ -44,7 +44,7 @@ Partial Public Class frmMain
 
             ' With no checked rows, message 24 is shown and no save dialog opens.
             If Me.spdEditList_taihi.ActiveSheet.RowCount = 0 Then
-                Call OutputMESSAGE(24, Nothing)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24, Nothing)
                 Exit Sub
             End If
 
@@ -91,25 +91,25 @@ Partial Public Class frmMain
                             aryW(0) = "出力するファイルの拡張子"
                             aryW(1) = "「.xls」または「.csv」を"
 
-                            OutputMESSAGE(36, aryW)
+                            OutputMESSAGE(INT_MESSAGE_SEQ_36, aryW)
                             Exit Sub
                     End Select
 
                     '完了メッセージ
                     ReDim aryMsg(0)
                     aryMsg(0) = "ファイル出力"
-                    OutputMESSAGE(3, aryMsg)
+                    OutputMESSAGE(INT_MESSAGE_SEQ_3, aryMsg)
                 End If
             End With
 
         Catch ex As Exception
             'ファイルストリーム生成エラー
             If Err.Number = 57 Then
-                OutputMESSAGE(43, Nothing)
+                OutputMESSAGE(INT_MESSAGE_SEQ_43, Nothing)
                 Exit Sub
                 'ファイルが開けない場合
             ElseIf Err.Number = 5 Then
-                OutputMESSAGE(44, Nothing)
+                OutputMESSAGE(INT_MESSAGE_SEQ_44, Nothing)
                 Exit Sub
             Else
                 Throw ex
@@ -142,9 +142,9 @@ Partial Public Class frmMain
                     Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 1).Text = l_SheetView.Cells(intRetRow, 1).Text
 
                     If l_SheetView.Cells(intRetRow, 2).Value = 0 Then
-                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = "ユーザーカード"
+                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = STR_RANKNAME_USER
                     Else
-                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = "Ｍカード"
+                        Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 2).Text = STR_RANKNAME_MST
                     End If
                     Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 3).Text = l_SheetView.Cells(intRetRow, 3).Text
                     Me.spdEditList_taihi.ActiveSheet.Cells(Me.spdEditList_taihi.ActiveSheet.RowCount - 1, 4).Text = l_SheetView.Cells(intRetRow, 4).Text
@@ -152,7 +152,7 @@ Partial Public Class frmMain
             Next
 
             If Me.spdEditList_taihi.ActiveSheet.RowCount = 0 Then
-                Call OutputMESSAGE(24, Nothing)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_24, Nothing)
                 Exit Sub
             End If
 
@@ -162,7 +162,7 @@ Partial Public Class frmMain
                 ReDim aryWork(0)
                 aryWork(0) = "チェックされた行の印刷"
                 ' Printing stops when the user answers No to the confirmation.
-                If OutputMESSAGE(32, aryWork) = MsgBoxResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_32, aryWork) = MsgBoxResult.No Then
                     Exit Sub
                 End If
                 ' The active row of the copy is reset to Window before printing and set back to

@@ -21,11 +21,9 @@ Partial Public Class frmMain
         Me.txtNewUPwd.Text = ""
         Me.txtMode.Text = ""
         Me.cmbNewMode.Items.Clear()
-        ' The display text of item 1 must stay equal to the string ConnectInitTabs1 compares
-        ' against.
-        Me.cmbNewMode.Items.Add(New gs_Item("1", "1:ユーザーモード"))
-        Me.cmbNewMode.Items.Add(New gs_Item("2", "2:マスターモード"))
-        Me.cmbNewMode.Items.Add(New gs_Item("3", "3:マネジメントモード"))
+        Me.cmbNewMode.Items.Add(New gs_Item("1", STR_MODNAME_USER))
+        Me.cmbNewMode.Items.Add(New gs_Item("2", STR_MODNAME_MST))
+        Me.cmbNewMode.Items.Add(New gs_Item("3", STR_MODNAME_MNG))
         Me.txtMPwd2.Text = ""
         Me.txtNewMPwd2.Text = ""
 
@@ -250,7 +248,7 @@ Partial Public Class frmMain
 
         Try
             'INTERLOCK終了時の処理
-            If OutputMESSAGE(5, Nothing) = vbNo Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_5, Nothing) = vbNo Then
                 e.Cancel = True
                 Exit Sub
             End If
@@ -328,7 +326,7 @@ Partial Public Class frmMain
             ConnectInitTabs5()
 
             'ユーザー最大登録数の設定
-            g_MaxUser = 250
+            g_MaxUser = INT_DLMAXUSER_VER10
 
             Me.lblDoorlock_1.Text = "接続先 "
             ' This label reads txtDLId and txtInfo06, which ConnectInitTabs0 and ConnectInitTabs1
@@ -454,7 +452,7 @@ Partial Public Class frmMain
         Me.txtMode.Text = Me.txtInfo05.Text
         Me.cmbNewMode.SelectedIndex = -1
         '現在のモード表示に応じたタブの表示
-        If Me.txtMode.Text = "1:ユーザーモード" Then
+        If Me.txtMode.Text = STR_MODNAME_USER Then
             Me.utbUpdate.Tabs(2).Visible = False
             Me.txtMPwd2.Text = ""
         Else
@@ -463,8 +461,8 @@ Partial Public Class frmMain
         End If
         Me.txtNewMPwd2.Text = ""
 
-        Me.lblModWarning.Text = GetMESSAGE(40, Nothing)
-        Me.lblIniWarning.Text = GetMESSAGE(41, Nothing)
+        Me.lblModWarning.Text = GetMESSAGE(INT_MESSAGE_SEQ_40, Nothing)
+        Me.lblIniWarning.Text = GetMESSAGE(INT_MESSAGE_SEQ_41, Nothing)
 
 
     End Sub
@@ -561,7 +559,7 @@ Partial Public Class frmMain
 
         Try
 
-            If OutputMESSAGE(5, Nothing) = vbYes Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_5, Nothing) = vbYes Then
                 ' The handler is detached so that Me.Close below does not run frmMain_FormClosing,
                 ' which would ask for confirmation again and repeat the disconnect and save.
                 RemoveHandler FormClosing, AddressOf frmMain_FormClosing
@@ -721,35 +719,35 @@ Partial Public Class frmMain
         Try
             'ドアロックID チェック
             If Me.txtInfo01.Text.Trim.Length = 0 Then
-                OutputMESSAGE(1, New String() {"ドアロックID"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, New String() {"ドアロックID"})
                 Me.txtInfo01.Focus()
                 Exit Sub
             End If
 
             'ドアロック名称 チェック
             If Me.txtInfo06.Text.Trim.Length = 0 Then
-                OutputMESSAGE(1, New String() {"ドアロック名称"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, New String() {"ドアロック名称"})
                 Me.txtInfo06.Focus()
                 Exit Sub
             End If
 
             'ドアロック名称 'のチェック
             If Me.txtInfo06.Text.IndexOf("'") >= 0 Then
-                OutputMESSAGE(47, New String() {"ドアロック名称", "「'」"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_47, New String() {"ドアロック名称", "「'」"})
                 Me.txtInfo06.Focus()
                 Exit Sub
             End If
 
             'ドアロック名称 チェック
             If Me.txtInfo06.Text.Trim.Length = 0 Then
-                OutputMESSAGE(1, New String() {"ドアロック名称"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, New String() {"ドアロック名称"})
                 Me.txtInfo06.Focus()
                 Exit Sub
             End If
 
             '当初ドアロックIDが0000の場合更新不可
             If Me.txtInfo01.Text = "0000" Then
-                OutputMESSAGE(2, New String() {"初期ドアロック"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_2, New String() {"初期ドアロック"})
                 Me.txtInfo01.Focus()
                 Exit Sub
             End If
@@ -760,7 +758,7 @@ Partial Public Class frmMain
                 ' every row with this ID.
                 For rowidx = 0 To .RowCount - 1
                     If Me.txtInfo01.Text = .Cells(rowidx, 1).Text Then
-                        If OutputMESSAGE(4, New String() {"入力されたドアロックID"}) = vbNo Then
+                        If OutputMESSAGE(INT_MESSAGE_SEQ_4, New String() {"入力されたドアロックID"}) = vbNo Then
                             Me.txtInfo01.Focus()
                             Exit Sub
                         Else
@@ -773,7 +771,7 @@ Partial Public Class frmMain
 
             '現在のID情報を更新
             If Not used Then
-                If OutputMESSAGE(37, Nothing) = vbNo Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_37, Nothing) = vbNo Then
                     Exit Sub
                 End If
                 BeginTransaction()
@@ -813,7 +811,7 @@ Partial Public Class frmMain
             End With
 
             'メッセージ出力
-            OutputMESSAGE(3, New String() {"登録"})
+            OutputMESSAGE(INT_MESSAGE_SEQ_3, New String() {"登録"})
 
         Catch ex As Exception
             Throw (ex)

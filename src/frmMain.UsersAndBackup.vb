@@ -43,7 +43,7 @@ Partial Public Class frmMain
                     End If
                 Next
                 If blnChk = False Then
-                    Call OutputMESSAGE(24, Nothing)
+                    Call OutputMESSAGE(INT_MESSAGE_SEQ_24, Nothing)
                     Exit Sub
                 End If
             End With
@@ -51,7 +51,7 @@ Partial Public Class frmMain
             Dim strMessage(0) As String
             '更新するかどうか
             strMessage(0) = "ドアロックに登録"
-            If OutputMESSAGE(25, strMessage) = MsgBoxResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_25, strMessage) = MsgBoxResult.No Then
                 Exit Sub
             End If
 
@@ -75,7 +75,7 @@ Partial Public Class frmMain
             If blnUpdate = True Then
                 Dim strMsg2(0) As String
                 strMsg2(0) = "管理番号"
-                OutputMESSAGE(1, strMsg2)
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, strMsg2)
                 Exit Sub
             End If
 
@@ -87,7 +87,7 @@ Partial Public Class frmMain
                         Dim strMesage(1) As String
                         strMesage(0) = "管理番号に"
                         strMesage(1) = g_MaxUser & "以下の値を"
-                        OutputMESSAGE(36, strMesage)
+                        OutputMESSAGE(INT_MESSAGE_SEQ_36, strMesage)
                         .Cells(0, 0, .RowCount - 1, .ColumnCount - 1).BackColor = SystemColors.Window
                         .Cells(ljRow, 0, ljRow, .ColumnCount - 1).BackColor = Color.FromArgb(128, 255, 128)
                         Exit Sub
@@ -127,7 +127,7 @@ Partial Public Class frmMain
             'メッセージ出力処理
             'メッセージが発生した場合は処理終了
             If blnUpdate = True Then
-                Call OutputMESSAGE(30, strMess)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_30, strMess)
 
                 '更新処理中断
                 Exit Sub
@@ -138,7 +138,7 @@ Partial Public Class frmMain
                 Dim strMsg(0) As String
                 strMsg(0) = g_MaxUser + 1 & "件以上"
 
-                Call OutputMESSAGE(2, strMsg)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_2, strMsg)
                 Exit Sub
 
             End If
@@ -151,7 +151,7 @@ Partial Public Class frmMain
 
                 Dim strMsg(0) As String
                 strMsg(0) = "管理者パスワード"
-                Call OutputMESSAGE(10, strMsg)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_10, strMsg)
                 Exit Sub
 
             End If
@@ -160,7 +160,7 @@ Partial Public Class frmMain
 
                 Dim strMsg(0) As String
                 strMsg(0) = "使用者パスワード"
-                Call OutputMESSAGE(10, strMsg)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_10, strMsg)
                 Exit Sub
 
             End If
@@ -193,7 +193,7 @@ Partial Public Class frmMain
 
                     Dim strMsg(0) As String
                     strMsg(0) = "カギ情報"
-                    Call OutputMESSAGE(28, strMsg)
+                    Call OutputMESSAGE(INT_MESSAGE_SEQ_28, strMsg)
                     Exit Sub
 
                 End If
@@ -208,7 +208,7 @@ Partial Public Class frmMain
             Dim strMessage2(0) As String
             '登録完了メッセージを表示する
             strMessage2(0) = "ドアロックへの登録"
-            Call OutputMESSAGE(3, strMessage2)
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessage2)
 
 
         Catch ex As System.Exception
@@ -294,20 +294,20 @@ Partial Public Class frmMain
             If txtUserId.Text.Trim().Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "ユーザーID"
-                Call OutputMESSAGE(1, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 txtUserId.Focus()
                 Exit Sub
             ElseIf Regex.IsMatch(txtUserId.Text, "^[a-zA-Z0-9]+$") = False Then
                 Dim strMessage(1) As String
                 strMessage(0) = "ユーザーID"
                 strMessage(1) = "半角英数字"
-                Call OutputMESSAGE(14, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_14, strMessage)
                 txtUserId.Focus()
                 Exit Sub
             ElseIf txtUserId.Text = "1" Then
                 Dim strMessage(0) As String
                 strMessage(0) = "初期ユーザーID"
-                Call OutputMESSAGE(2, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_2, strMessage)
                 txtUserId.Focus()
                 Exit Sub
             End If
@@ -316,14 +316,14 @@ Partial Public Class frmMain
             If txtUserNm.Text.Trim().Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "ユーザー名称"
-                Call OutputMESSAGE(1, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 txtUserNm.Focus()
                 Exit Sub
             ElseIf txtUserNm.Text.IndexOf("'") >= 0 Then
                 Dim strMessage(1) As String
                 strMessage(0) = "ユーザー名称"
                 strMessage(1) = "「'」"
-                Call OutputMESSAGE(47, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_47, strMessage)
                 txtUserNm.Focus()
                 Exit Sub
             End If
@@ -332,14 +332,14 @@ Partial Public Class frmMain
             If txtPwd.Text.Trim().Length = 0 Then
                 Dim strMessage(0) As String
                 strMessage(0) = "パスワード"
-                Call OutputMESSAGE(1, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_1, strMessage)
                 txtPwd.Focus()
                 Exit Sub
             ElseIf Regex.IsMatch(txtPwd.Text, "^[a-zA-Z0-9]+$") = False Then
                 Dim strMessage(1) As String
                 strMessage(0) = "パスワード"
                 strMessage(1) = "半角英数字"
-                Call OutputMESSAGE(14, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_14, strMessage)
                 txtPwd.Focus()
                 Exit Sub
             End If
@@ -348,7 +348,7 @@ Partial Public Class frmMain
             If txtPwd.Text <> txtPwdConfirm.Text Then
                 Dim strMessage(0) As String
                 strMessage(0) = "パスワード"
-                Call OutputMESSAGE(29, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_29, strMessage)
                 txtPwdConfirm.Focus()
                 Exit Sub
             End If
@@ -357,13 +357,13 @@ Partial Public Class frmMain
             If txtUserId.ReadOnly = True Then
                 strMsg(0) = "入力されたユーザーID"
 
-                If OutputMESSAGE(4, strMsg) = MsgBoxResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_4, strMsg) = MsgBoxResult.No Then
                     txtUserId.Focus()
                     Exit Sub
                 End If
 
             Else
-                If OutputMESSAGE(37, Nothing) = MsgBoxResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_37, Nothing) = MsgBoxResult.No Then
                     Exit Sub
                 End If
             End If
@@ -436,7 +436,7 @@ Partial Public Class frmMain
             '登録完了メッセージを表示する
             Dim strMessage2(0) As String
             strMessage2(0) = "登録"
-            Call OutputMESSAGE(3, strMessage2)
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessage2)
 
         Catch ex As System.Exception
             Throw ex
@@ -492,7 +492,7 @@ Partial Public Class frmMain
 
                 Dim strMessage(0) As String
                 strMessage(0) = "ログイン中のユーザーID"
-                Call OutputMESSAGE(6, strMessage)
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_6, strMessage)
                 txtUserId.Focus()
                 Exit Sub
 
@@ -504,7 +504,7 @@ Partial Public Class frmMain
                 Dim strMsg(0) As String
                 strMsg(0) = "ユーザーＩＤ「" & .Cells(.ActiveRowIndex, 0).Text & "」"
 
-                If OutputMESSAGE(8, strMsg) = MsgBoxResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_8, strMsg) = MsgBoxResult.No Then
                     Exit Sub
                 End If
 
@@ -519,7 +519,7 @@ Partial Public Class frmMain
                     '削除完了メッセージを出力する
                     Dim strMessage(0) As String
                     strMessage(0) = "削除"
-                    Call OutputMESSAGE(3, strMessage)
+                    Call OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessage)
 
                 Else
 
@@ -957,14 +957,14 @@ Partial Public Class frmMain
                 Dim msg(1) As String
                 msg(0) = "バップアップ先"
                 msg(1) = "バックアップ先"
-                OutputMESSAGE(31, msg)
+                OutputMESSAGE(INT_MESSAGE_SEQ_31, msg)
                 Exit Sub
             End If
 
             Dim strMessage1(0) As String
             strMessage1(0) = "データベースのバックアップ"
 
-            If OutputMESSAGE(32, strMessage1) = MsgBoxResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_32, strMessage1) = MsgBoxResult.No Then
                 Exit Sub
             End If
 
@@ -986,7 +986,7 @@ Partial Public Class frmMain
 
             Dim strMessag(0) As String
             strMessag(0) = "データベースのバックアップ"
-            Call OutputMESSAGE(3, strMessag)
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessag)
 
         Catch ex As System.Exception
             ' A failed backup leaves the database connected again.
@@ -1022,7 +1022,7 @@ Partial Public Class frmMain
                 Dim msg(1) As String
                 msg(0) = "バップアップデータ"
                 msg(1) = "バップアップデータ"
-                OutputMESSAGE(31, msg)
+                OutputMESSAGE(INT_MESSAGE_SEQ_31, msg)
                 Exit Sub
             End If
 
@@ -1030,7 +1030,7 @@ Partial Public Class frmMain
 
             strMessage(0) = "データベースのリストア"
 
-            If OutputMESSAGE(33, strMessage) = MsgBoxResult.No Then
+            If OutputMESSAGE(INT_MESSAGE_SEQ_33, strMessage) = MsgBoxResult.No Then
                 Exit Sub
             End If
 
@@ -1090,7 +1090,7 @@ Partial Public Class frmMain
             Dim strMessage2(0) As String
 
             strMessage2(0) = "データベースのリストア"
-            Call OutputMESSAGE(3, strMessage2)
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, strMessage2)
 
             Call initDisp()
 

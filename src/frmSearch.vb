@@ -34,8 +34,8 @@ Public Class frmSearch
       'ランク
       Me.cmbRank.Items.Clear()
       Me.cmbRank.Items.Add(New gs_Item("0", ""))
-      Me.cmbRank.Items.Add(New gs_Item("4", "ユーザーカード"))
-      Me.cmbRank.Items.Add(New gs_Item("2", "Ｍカード"))
+      Me.cmbRank.Items.Add(New gs_Item("4", STR_RANKNAME_USER))
+      Me.cmbRank.Items.Add(New gs_Item("2", STR_RANKNAME_MST))
       Me.cmbRank.SelectedIndex = 0
       Me.txtCtrlNo.Text = ""
       Me.chkMan.Checked = False
@@ -79,25 +79,25 @@ Public Class frmSearch
          '入力項目にシングルコーテーションが含まれていた場合
          '******************************************************
          If Me.txtName.Text.IndexOf("'") >= 0 Then
-            Call OutputMESSAGE(47, {"名前", "「'」"})
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"名前", "「'」"})
             Call Me.txtName.Focus()
             Exit Sub
          End If
 
          If Me.txtKey.Text.IndexOf("'") >= 0 Then
-            Call OutputMESSAGE(47, {"カギ情報", "「'」"})
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"カギ情報", "「'」"})
             Call Me.txtKey.Focus()
             Exit Sub
          End If
 
          If Me.txtEmpCdJkn.Text.IndexOf("'") >= 0 Then
-            Call OutputMESSAGE(47, {"従業員コード", "「'」"})
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"従業員コード", "「'」"})
             Call Me.txtEmpCdJkn.Focus()
             Exit Sub
          End If
 
          If Me.txtRemarks.Text.IndexOf("'") >= 0 Then
-            Call OutputMESSAGE(47, {"備考", "「'」"})
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"備考", "「'」"})
             Call Me.txtRemarks.Focus()
             Exit Sub
          End If

@@ -78,14 +78,14 @@ Public Class frmUserEdit
         cmbRank.Items.Clear()
         ' Only two ranks exist. ProcUserCheck maps "4" to index 0 and every other value to index
         ' 1.
-        cmbRank.Items.Add(New gs_Item("4", "ユーザーカード"))
-        cmbRank.Items.Add(New gs_Item("2", "Ｍカード"))
+        cmbRank.Items.Add(New gs_Item("4", STR_RANKNAME_USER))
+        cmbRank.Items.Add(New gs_Item("2", STR_RANKNAME_MST))
         cmbRank.SelectedIndex = 0
 
         rdoMan.Checked = True
         rdoWoman.Checked = False
 
-        lblSub.Text = mdlMain.GetMESSAGE(45, Nothing)
+        lblSub.Text = mdlMain.GetMESSAGE(INT_MESSAGE_SEQ_45, Nothing)
 
     End Sub
 
@@ -147,26 +147,26 @@ Public Class frmUserEdit
         Try
             '// 入力チェック
             If txtName.Text.Trim.Length = 0 Then
-                OutputMESSAGE(1, {"名前"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, {"名前"})
                 txtName.Focus()
                 Exit Sub
             End If
 
             If txtName.Text.IndexOf("'") >= 0 Then
-                Call OutputMESSAGE(47, {"名前", "「'」"})
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"名前", "「'」"})
                 txtName.Focus()
                 Exit Sub
             End If
 
             If txtIDm.Text.Trim.Length = 0 Then
-                OutputMESSAGE(1, {"カギ情報"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_1, {"カギ情報"})
                 txtIDm.Focus()
                 Exit Sub
             Else
                 ' The ID must be exactly MaxLength (16) characters, the same length the reader
                 ' produces.
                 If txtIDm.Text.Trim.Length <> txtIDm.MaxLength Then
-                    OutputMESSAGE(36, {"カギ情報", txtIDm.MaxLength.ToString() & "桁"})
+                    OutputMESSAGE(INT_MESSAGE_SEQ_36, {"カギ情報", txtIDm.MaxLength.ToString() & "桁"})
                     txtIDm.Focus()
                     Exit Sub
                 End If
@@ -174,24 +174,24 @@ Public Class frmUserEdit
             ' The hex-only rule also keeps quotes out of the key ID, which is later concatenated
             ' into the WHERE text of GetQTDATAEDITList.
             If System.Text.RegularExpressions.Regex.IsMatch(txtIDm.Text, "^[a-fA-F0-9]+$") = False Then
-                OutputMESSAGE(14, {"カギ情報", "半角英数字(0～9,A～F)"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_14, {"カギ情報", "半角英数字(0～9,A～F)"})
                 txtIDm.Focus()
                 Exit Sub
             End If
             If CheckKeyId(txtIDm.Text) = False Then
-                OutputMESSAGE(34, {"カギ情報"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_34, {"カギ情報"})
                 txtIDm.Focus()
                 Exit Sub
             End If
 
             If txtEmpCd.Text.IndexOf("'") >= 0 Then
-                OutputMESSAGE(47, {"従業員コード", "「'」"})
+                OutputMESSAGE(INT_MESSAGE_SEQ_47, {"従業員コード", "「'」"})
                 txtEmpCd.Focus()
                 Exit Sub
             End If
 
             If txtRemarks.Text.IndexOf("'") >= 0 Then
-                Call OutputMESSAGE(47, {"備考", "「'」"})
+                Call OutputMESSAGE(INT_MESSAGE_SEQ_47, {"備考", "「'」"})
                 txtRemarks.Focus()
                 Exit Sub
             End If
@@ -199,9 +199,9 @@ Public Class frmUserEdit
 
             '// 登録キーにカギ情報があるかどうかを確認する
             If ChkQTREGISTERKEY(txtIDm.Text) = False Then
-                If OutputMESSAGE(37, Nothing) = DialogResult.No Then Exit Sub
+                If OutputMESSAGE(INT_MESSAGE_SEQ_37, Nothing) = DialogResult.No Then Exit Sub
             Else
-                If OutputMESSAGE(4, {"入力されたカギ情報"}) = DialogResult.No Then
+                If OutputMESSAGE(INT_MESSAGE_SEQ_4, {"入力されたカギ情報"}) = DialogResult.No Then
                     txtIDm.Focus()
                     Exit Sub
                 End If
@@ -304,7 +304,7 @@ Public Class frmUserEdit
             CommitTransaction()
             ' Tells the caller a change was committed. Cancel sets it back to False.
             g_UserEditFlg = True
-            Call OutputMESSAGE(3, {"登録"})
+            Call OutputMESSAGE(INT_MESSAGE_SEQ_3, {"登録"})
 
             Me.Close()
         Catch ex As Exception

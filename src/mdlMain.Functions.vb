@@ -936,7 +936,7 @@ Partial Public Module mdlMain
                     End If
                     ' A lock that no longer answers ends the read after ten empty replies in a row.
                     intNoReply = intNoReply + 1
-                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(42, Nothing))
+                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(INT_MESSAGE_SEQ_42, Nothing))
                 End If
 
             Loop
@@ -1084,7 +1084,7 @@ Partial Public Module mdlMain
                 Else
                     ' A lock that no longer answers ends the download after ten empty replies in a row.
                     intNoReply = intNoReply + 1
-                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(42, Nothing))
+                    If intNoReply >= 10 Then Throw New TimeoutException(GetMESSAGE(INT_MESSAGE_SEQ_42, Nothing))
                 End If
             Loop While pRecCnt < MaxCnt
 
