@@ -42,10 +42,10 @@ Partial Public Class frmMain
                 'プログレスバーを更新
                 If prgBar.Value < 100 Then
                     '変化後の値を取得
-                    iAfterProgressValue = CInt(prgBar.Value + Fix(((lngLoopCnt + 1) / CInt(g_Rireki.Length) * 30)))
+                    iAfterProgressValue = CInt(prgBar.Value + Fix(((lngLoopCnt + 1) / g_Rireki.Length * 30)))
                     '取得した変更値が１００を超えない場合に操作
                     If iAfterProgressValue < 100 Then
-                        prgBar.Value = CInt(prgBar.Value + Fix(((lngLoopCnt + 1) / CInt(g_Rireki.Length) * 30)))
+                        prgBar.Value = CInt(prgBar.Value + Fix(((lngLoopCnt + 1) / g_Rireki.Length * 30)))
                     End If
                 End If
                 lblStatus.Text = prgBar.Value & "%"
@@ -461,10 +461,10 @@ Partial Public Class frmMain
                         For lngCnt = 0 To .RowCount - 1
 
                             'データが履歴テーブル名にないか確認
-                            If GetRirekiChk(CStr(.Cells(lngCnt, 5).Text), _
+                            If GetRirekiChk(.Cells(lngCnt, 5).Text, _
                                                        (.Cells(lngCnt, 0).Text & " " & .Cells(lngCnt, 1).Text),
-                                                       CStr(.Cells(lngCnt, 8).Text),
-                                                       CStr(.Cells(lngCnt, 3).Text)) = False Then
+                                                       .Cells(lngCnt, 8).Text,
+                                                       .Cells(lngCnt, 3).Text) = False Then
 
                                 Dim gtRireki As New gt_Rireki
 
@@ -487,7 +487,7 @@ Partial Public Class frmMain
 
                                 BeginTransaction()
 
-                                blnCommit = InsertQTEVENTRECORD(CStr(.Cells(lngCnt, 5).Text), g_LoginUserAuth(0).USERID, gtRireki)
+                                blnCommit = InsertQTEVENTRECORD(.Cells(lngCnt, 5).Text, g_LoginUserAuth(0).USERID, gtRireki)
 
                                 'データを登録した数を確認、指定と異なる場合、エラーとする。
                                 If blnCommit Then
@@ -529,7 +529,7 @@ Partial Public Class frmMain
 
     Private Sub btnRefRireki_Click(sender As Object, e As EventArgs) Handles btnRefRireki.Click
 
-        Dim fileData As New SaveFileDialog
+        Dim sfdRireki As New SaveFileDialog
         Dim strPath As String = ""
         Dim strExcelPath As String = ""
 
@@ -540,7 +540,7 @@ Partial Public Class frmMain
                 Exit Sub
             End If
 
-            With fileData
+            With sfdRireki
                 .Filter = "履歴ﾌｧｲﾙ(*.rireki)|*.rireki"
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                     'Key情報COL(8列目)を表示して出力する。

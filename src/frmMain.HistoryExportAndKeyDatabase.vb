@@ -128,7 +128,7 @@ Partial Public Class frmMain
 
     End Sub
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
-        Dim SpdDb_PrintInfo As New PrintInfo
+        Dim SpdRefer_PrintInfo As New PrintInfo
         Try
 
             With spdRefer.ActiveSheet
@@ -152,7 +152,7 @@ Partial Public Class frmMain
                 'セルの背景色をクリア
                 .Cells(.ActiveRowIndex, 0, .ActiveRowIndex, .ColumnCount - 1).BackColor = SystemColors.Window
 
-                With SpdDb_PrintInfo
+                With SpdRefer_PrintInfo
                     .ShowRowHeaders = False '行・列見出し印刷設定（行・列見出しを印刷するかしないか）
                     .ZoomFactor = 0.77      '拡大・縮小設定
                     .Margin.Header = 15     'ヘッダー開始位置
@@ -164,7 +164,7 @@ Partial Public Class frmMain
                     .Preview = True         'プレビュー設定
                 End With
 
-                spdRefer.ActiveSheet.PrintInfo = SpdDb_PrintInfo
+                spdRefer.ActiveSheet.PrintInfo = SpdRefer_PrintInfo
 
                 ' The active row's highlight is removed before printing and afterwards set back to
                 ' the same green used by the click and cell-move handlers. This keeps the
@@ -312,18 +312,18 @@ Partial Public Class frmMain
         ' Static keeps the state across clicks: the first click checks every row and the next
         ' unchecks them all, whatever single rows were changed by hand in between. The state flips
         ' even when the list is empty.
-        Static btnDBSel1_Clickstatic As Boolean = True
+        Static blnNextCheck As Boolean = True
 
         Try
             With spdEditList.ActiveSheet
                 Dim i As Integer = 0
                 For i = 0 To .RowCount - 1
-                    .Cells(i, 0).Value = btnDBSel1_Clickstatic
+                    .Cells(i, 0).Value = blnNextCheck
                 Next i
 
             End With
 
-            btnDBSel1_Clickstatic = Not btnDBSel1_Clickstatic
+            blnNextCheck = Not blnNextCheck
         Catch ex As Exception
             '例外の場合は例外をスロー
             Throw ex
@@ -334,16 +334,16 @@ Partial Public Class frmMain
     Private Sub btnDBSel2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Same toggle as btnDBSel1_Click, with its own state, for spdDb.
-        Static btnDBSel2_Clickstatic As Boolean = True
+        Static blnNextCheck As Boolean = True
 
         Try
             With spdDb.ActiveSheet
                 Dim i As Integer = 0
                 For i = 0 To .RowCount - 1
-                    .Cells(i, 0).Value = btnDBSel2_Clickstatic
+                    .Cells(i, 0).Value = blnNextCheck
                 Next i
 
-                btnDBSel2_Clickstatic = Not btnDBSel2_Clickstatic
+                blnNextCheck = Not blnNextCheck
             End With
         Catch ex As Exception
             '例外の場合は例外をスロー
@@ -486,7 +486,7 @@ Partial Public Class frmMain
         Dim intBeforeColumnCount As Integer
         Dim mSkin As SheetSkin
         Dim mFileName As String = ""
-        Dim mFileTitle As String = ""
+        Dim mDecryptFilePath As String = ""
         Dim mWk As String = ""
 
         ' Captured before the dialog so the import can give the scratch sheet the same number of
@@ -519,18 +519,18 @@ Partial Public Class frmMain
                     spdDb_Taihi.ActiveSheet.RowCount = 0
 
                     'データ復号
-                    mFileTitle = MakeDecryptFile(mFileName)
+                    mDecryptFilePath = MakeDecryptFile(mFileName)
                     ' An empty result from MakeDecryptFile stops the import before anything
                     ' touches the database. Otherwise the returned path is opened as a workbook
                     ' below.
-                    If mFileTitle = "" Then
+                    If mDecryptFilePath = "" Then
                         MessageBox.Show("不正なファイルが指定されました。正しいファイルを指定してください。", "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Exit Sub
                     End If
 
                     ' The workbook must contain a sheet named "Sheet1". DeleteTempFile is called
                     ' only after the sheet has been loaded.
-                    spdDb_Taihi.ActiveSheet.OpenExcel(mFileTitle, "Sheet1")
+                    spdDb_Taihi.ActiveSheet.OpenExcel(mDecryptFilePath, "Sheet1")
                     DeleteTempFile()
                     ' The loaded workbook can change the column count, so the sheet is set back to
                     ' the count spdDb had before the import. The column mapping below relies on at

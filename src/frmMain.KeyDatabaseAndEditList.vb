@@ -58,7 +58,7 @@ Partial Public Class frmMain
 
             Dim SheetView As FarPoint.Win.Spread.SheetView = spdDb_Taihi.ActiveSheet
 
-            ' A return of 7 (vbNo) cancels. The copied rows stay on the print sheet.
+            ' Answering No cancels. The copied rows stay on the print sheet.
             If OutputMESSAGE(INT_MESSAGE_SEQ_32, "チェックされた行の印刷") = DialogResult.No Then
                 Exit Sub
             End If

@@ -15,7 +15,7 @@ Partial Public Class frmMain
         Dim intRetRow As Integer = 0
         Dim sfdWork As New SaveFileDialog
 
-        Dim l_Ansi_tagName As String = ""
+        Dim l_FileName As String = ""
         Dim l_out_extension As String = ""
         Dim aryMsg() As String
         Dim aryW() As String
@@ -58,8 +58,8 @@ Partial Public Class frmMain
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                     'エクスポートOK
 
-                    l_Ansi_tagName = .FileName
-                    l_out_extension = System.IO.Path.GetExtension(l_Ansi_tagName)  'タグ名の拡張子
+                    l_FileName = .FileName
+                    l_out_extension = System.IO.Path.GetExtension(l_FileName)  'ファイル名の拡張子
                     ' The extension is lowercased so ".XLS" or ".Csv" still match the cases below.
                     l_out_extension = StrConv(l_out_extension, VbStrConv.Lowercase)   '小文字
                     'エクスポート拡張子チェック
@@ -74,14 +74,14 @@ Partial Public Class frmMain
                             ' The empty check column is hidden only while saving and is shown
                             ' again afterwards.
                             Me.spdEditList_taihi.ActiveSheet.Columns(0).Visible = False
-                            Me.spdEditList_taihi.SaveExcel(l_Ansi_tagName, FarPoint.Excel.ExcelSaveFlags.SaveAsFiltered)
+                            Me.spdEditList_taihi.SaveExcel(l_FileName, FarPoint.Excel.ExcelSaveFlags.SaveAsFiltered)
                             Me.spdEditList_taihi.ActiveSheet.Columns(0).Visible = True
 
                         Case ".csv"
                             ' The range starts at row 0, column 1 and covers RowCount rows by 4
                             ' columns, so columns 1 to 4 are written. Rows end with vbCr, cells
                             ' are split by commas and no quote character is added.
-                            Me.spdEditList_taihi.ActiveSheet.SaveTextFileRange(0, 1, Me.spdEditList_taihi.ActiveSheet.RowCount, 4, l_Ansi_tagName, False, _
+                            Me.spdEditList_taihi.ActiveSheet.SaveTextFileRange(0, 1, Me.spdEditList_taihi.ActiveSheet.RowCount, 4, l_FileName, False, _
                                                                                FarPoint.Win.Spread.Model.IncludeHeaders.ColumnHeadersCustomOnly, vbCr, ",", "")
 
                         ' Any other extension shows message 36 and writes no file.

@@ -44,7 +44,7 @@ Partial Public Class frmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub initTabs2()
-        Dim dtDL As New DataTable
+        Dim dtEvent As New DataTable
         Dim rowidx As Integer = 0
         '入退室履歴一覧
         Me.btnRefDL.Enabled = False
@@ -57,13 +57,13 @@ Partial Public Class frmMain
         Me.txtNameRirekiJkn.Text = ""
         Me.txtIdmRirekiJkn.Text = ""
         EditDlCmb(Me.cmbCondDLId)
-        dtDL = GetQTEVENT()
+        dtEvent = GetQTEVENT()
 
         Me.cmbCondEvent.Items.Clear()
         ' "ALL" is added ahead of the event list, so index 0 is always valid.
         Me.cmbCondEvent.Items.Add(New gs_Item("ALL", "全て"))
-        For rowidx = 0 To dtDL.Rows.Count - 1
-            Me.cmbCondEvent.Items.Add(New gs_Item(dtDL.Rows(rowidx).Item("EVENT_NO"), dtDL.Rows(rowidx).Item("EVENT_NM")))
+        For rowidx = 0 To dtEvent.Rows.Count - 1
+            Me.cmbCondEvent.Items.Add(New gs_Item(dtEvent.Rows(rowidx).Item("EVENT_NO"), dtEvent.Rows(rowidx).Item("EVENT_NM")))
         Next
         If Me.cmbCondEvent.Items.Count > 0 Then
             Me.cmbCondEvent.SelectedIndex = 0
@@ -417,11 +417,11 @@ Partial Public Class frmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ConnectInitTabs1()
-        Dim intTerm As Integer = 0
+        Dim userIndex As Integer = 0
 
         ' Only the first entry of g_LoginUserAuth is checked. An AUTH_SETCHG of 0 hides the
         ' settings tab and its menu item.
-        If g_LoginUserAuth(intTerm).AUTH_SETCHG = 0 Then
+        If g_LoginUserAuth(userIndex).AUTH_SETCHG = 0 Then
             Me.tlsMenuFunc02.Visible = False
             Me.tlsSepFunc01.Visible = False
             utbMain.Tabs(1).Visible = False

@@ -850,8 +850,7 @@ Partial Public Class frmMain
     '**************************************************************************************************
     Private Sub SetAuthChk(ByVal strAuth As String)
 
-        Dim pString As String = strAuth
-        Select Case pString
+        Select Case strAuth
             Case "ログイン設定"
                 chkAuth1.Checked = True
             Case "使用履歴照会"
@@ -948,7 +947,7 @@ Partial Public Class frmMain
         Dim objJet As New JRO.JetEngine()
         Dim DBEngine As JRO.IJetEngine
 
-        DBEngine = CType(objJet, JRO.IJetEngine)
+        DBEngine = objJet
 
 
         Try
@@ -1014,7 +1013,7 @@ Partial Public Class frmMain
         Dim objJet As New JRO.JetEngine()
         Dim DBEngine As JRO.IJetEngine
 
-        DBEngine = CType(objJet, JRO.IJetEngine)
+        DBEngine = objJet
 
         Try
 

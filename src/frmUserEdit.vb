@@ -92,9 +92,7 @@ Public Class frmUserEdit
     Private Sub btnRead_Click(sender As Object, e As EventArgs) Handles btnRead.Click
         Try
             '// ユーザーID取得
-            Dim strKeyId As String
-            strKeyId = getidm()
-            txtIDm.Text = strKeyId
+            txtIDm.Text = getidm()
 
         Catch ex As Exception
             Throw ex
@@ -141,7 +139,7 @@ Public Class frmUserEdit
         Dim i As Integer = 0
 
         Dim dt As New DataTable
-        Dim strResult As String = ""
+        Dim strCtrlNo As String = ""
         Dim RegistKey As gt_RegistKey
 
         Try
@@ -291,11 +289,11 @@ Public Class frmUserEdit
                     Exit Sub
                 End If
                 If RegistKey.CTRL_NO = "0" Then
-                    strResult = GetNextCtrlNo(RegistKey.RANK)
+                    strCtrlNo = GetNextCtrlNo(RegistKey.RANK)
                 Else
-                    strResult = RegistKey.CTRL_NO
+                    strCtrlNo = RegistKey.CTRL_NO
                 End If
-                If InsertQTDATAEDIT(RegistKey.KEY_ID, RegistKey.RANK, strResult) = False Then
+                If InsertQTDATAEDIT(RegistKey.KEY_ID, RegistKey.RANK, strCtrlNo) = False Then
                     RollbackTransaction()
                     Exit Sub
                 End If

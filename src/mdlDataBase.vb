@@ -359,7 +359,7 @@ Module mdlDataBase
     ''' <returns>Data.DataTable(実行結果)</returns>
     ''' <remarks>トランザクション管理、エラーメッセージ表示を行う</remarks>
     ''' -------------------------------------------------------------------------
-    Public Function ExecuteSql(ByVal sql As String, Optional ByVal tot As Integer = -1) As DataTable
+    Public Function ExecuteSql(ByVal sql As String, Optional ByVal intTimeout As Integer = -1) As DataTable
 
         Dim dt As New DataTable
 
@@ -368,16 +368,16 @@ Module mdlDataBase
             ' Passing Db_trn enlists the command in the open transaction. With no transaction
             ' open it is Nothing and the statement runs on its own.
             Dim dcd As New OleDbCommand(sql, Db_cn, Db_trn)
-            ' A negative tot keeps the provider's default timeout. Zero or more replaces it.
-            If tot > -1 Then
-                dcd.CommandTimeout = tot
+            ' A negative intTimeout keeps the provider's default timeout. Zero or more replaces it.
+            If intTimeout > -1 Then
+                dcd.CommandTimeout = intTimeout
             End If
-            Dim dr As New OleDbDataAdapter(dcd)
+            Dim da As New OleDbDataAdapter(dcd)
             ' Fill also runs INSERT, UPDATE, DELETE and ALTER statements. For those it returns
             ' an empty table, which callers take as success.
-            dr.Fill(dt)
+            da.Fill(dt)
 
-            dr.Dispose()
+            da.Dispose()
             dcd.Dispose()
 
         Catch ex As Exception
@@ -423,10 +423,10 @@ Module mdlDataBase
             For Each number As Object In numbers
                 dcd.Parameters.AddWithValue("?", CDbl(number))
             Next
-            Dim dr As New OleDbDataAdapter(dcd)
-            dr.Fill(dt)
+            Dim da As New OleDbDataAdapter(dcd)
+            da.Fill(dt)
 
-            dr.Dispose()
+            da.Dispose()
             dcd.Dispose()
 
         Catch ex As Exception
@@ -1342,7 +1342,7 @@ Module mdlDataBase
         Dim dt As New DataTable
         Dim dt2 As New DataTable
 
-        Dim strChar As String
+        Dim strOctetLength As String
         Dim strQuery As String = ""
         Dim blnRet As Boolean = False
 
@@ -1351,10 +1351,10 @@ Module mdlDataBase
         ' back.
         dt2 = Db_cn.GetSchema("Columns", {Nothing, Nothing, "QTEVENTRECORD"}) 'テーブル"QTEVENTRECORD"のカラム情報
 
-        strChar = ""
+        strOctetLength = ""
         For n As Integer = 0 To dt2.Rows.Count - 1
             If dt2.Rows(n).Item("COLUMN_NAME").ToString() = "USERNM" Then
-                strChar = dt2.Rows(n).Item("CHARACTER_OCTET_LENGTH").ToString()
+                strOctetLength = dt2.Rows(n).Item("CHARACTER_OCTET_LENGTH").ToString()
                 Exit For
             End If
         Next
@@ -1362,7 +1362,7 @@ Module mdlDataBase
 
         ' TEXT(85) reports an octet length of 170 (85 × 2). Any other size, or no USERNM
         ' column found, falls through to the ALTER.
-        If strChar = "170" Then
+        If strOctetLength = "170" Then
             Return True
         End If
 

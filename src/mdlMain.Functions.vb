@@ -39,19 +39,17 @@ Partial Public Module mdlMain
     ''' <returns>読込み結果</returns>
     ''' <remarks></remarks>
     Public Function IniFileRead(ByVal pKbn As String, ByVal pSection As String, ByVal pKey As String) As String
-        Dim strBusyoNum As String
+        Dim strBuffer As String
         Dim lngLen As Integer
-        Dim strData As String
         Dim strRet As String = ""
         Dim strFile As String
 
-        strBusyoNum = Space(255)
+        strBuffer = Space(255)
         strFile = g_PathName & g_IniFileName
 
         If pKbn = "STR" Then
-            lngLen = IniFileHandler.GetPrivateProfileString(pSection, pKey, "", strBusyoNum, Len(strBusyoNum), strFile)
-            strData = Left(strBusyoNum, InStr(strBusyoNum, vbNullChar) - 1)
-            strRet = strData
+            lngLen = IniFileHandler.GetPrivateProfileString(pSection, pKey, "", strBuffer, Len(strBuffer), strFile)
+            strRet = Left(strBuffer, InStr(strBuffer, vbNullChar) - 1)
         ElseIf pKbn = "NUM" Then
             strFile = g_PathName & g_IniFileName
             lngLen = IniFileHandler.GetPrivateProfileInt(pSection, pKey, 0, strFile)
@@ -150,16 +148,16 @@ Partial Public Module mdlMain
 
         Dim ret As Integer
 
-        Dim str As String = My.Application.Info.DirectoryPath & g_MdbFileName
+        Dim strMdbPath As String = My.Application.Info.DirectoryPath & g_MdbFileName
 
         g_MdbPath = My.Application.Info.DirectoryPath & g_MdbFileName
 
-        If str = "" Then
+        If strMdbPath = "" Then
             End     'アプリケーション終了
         End If
 
         '** データベース接続
-        If MDB_Connect(str) = False Then
+        If MDB_Connect(strMdbPath) = False Then
             End     'アプリケーション終了
         End If
 
@@ -209,7 +207,7 @@ Partial Public Module mdlMain
         Dim j As Integer
         Dim strMsg As String = ""
 
-        Dim strDLRec As String
+        Dim strDlId As String
 
         i = 0
         j = 0
@@ -248,8 +246,8 @@ Partial Public Module mdlMain
 
                     If rcvData.GetLength(0) > 3 Then
                         If rcvData(2) = Asc("A") Then
-                            strDLRec = GetDlId(pSerialPort)
-                            If strDLRec = "" Then
+                            strDlId = GetDlId(pSerialPort)
+                            If strDlId = "" Then
                                 pSerialPort.Close()
                                 Continue For
                             End If
@@ -279,7 +277,7 @@ Partial Public Module mdlMain
 #Region " ドアロック切断 "
 
     Public Function CloseInterLock(ByVal pSerialPort As System.IO.Ports.SerialPort) As Boolean
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
         Dim i As Integer
         Dim SendData(4) As Byte '送信データ
 
@@ -291,7 +289,7 @@ Partial Public Module mdlMain
 
         i = 0
 
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -308,13 +306,13 @@ Partial Public Module mdlMain
                     pSerialPort.Close()
                     MessageBox.Show("切断完了。", "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     g_blnConnectFlg = False
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
 
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -501,7 +499,7 @@ Partial Public Module mdlMain
 
             For i = 0 To 1
 
-                SendData(0) = CByte("&H02")
+                SendData(0) = &H2
                 SendData(1) = &H1
                 SendData(2) = &H74
                 SendData(3) = SendData(2) Xor 0
@@ -1146,13 +1144,13 @@ Partial Public Module mdlMain
 
     Public Function UpdDlID(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pstrDlId As String) As Boolean
 
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
         Dim i As Integer
         Dim arrData() As String
         Dim SendData(6) As Byte '送信データ
 
         i = 0
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -1176,12 +1174,12 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
                 If rcvData.GetLength(0) > 0 Then
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1193,7 +1191,7 @@ Partial Public Module mdlMain
 
 #Region " ドアロック時刻設定 "
     Public Function UpdTime(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pstrTime As String) As Boolean
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
 
         Dim pDate As String = CDate(pstrTime).ToString("yyyyMMddHHmmss")
         Dim PassData As String = ""
@@ -1202,7 +1200,7 @@ Partial Public Module mdlMain
         Dim SendData(10) As Byte '送信データ
 
         i = 0
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -1231,12 +1229,12 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
                 If rcvData.GetLength(0) > 0 Then
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1249,7 +1247,7 @@ Partial Public Module mdlMain
 #Region " ドアロックマスターパスワード設定 "
 
     Public Function UpdMastPass(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pstrMastPass As String) As Boolean
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
 
         Dim PassData As String = ""
         Dim i As Integer
@@ -1258,7 +1256,7 @@ Partial Public Module mdlMain
         Dim SendData(20) As Byte '送信データ
 
         i = 0
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -1302,12 +1300,12 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
                 If rcvData.GetLength(0) > 0 Then
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1321,7 +1319,7 @@ Partial Public Module mdlMain
 
     Public Function UpdUserPass(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pstrUserPass As String) As Boolean
 
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
 
         Dim PassData As String = ""
         Dim i As Integer
@@ -1330,7 +1328,7 @@ Partial Public Module mdlMain
         Dim SendData(20) As Byte '送信データ
 
         i = 0
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -1375,12 +1373,12 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
                 If rcvData.GetLength(0) > 0 Then
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1394,13 +1392,13 @@ Partial Public Module mdlMain
 
     Public Function UpdMode(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pintMod As Integer) As Boolean
 
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
         Dim i As Integer
         Dim strMod As String = ""
         Dim SendData(5) As Byte '送信データ
 
         i = 0
-        rsct = False
+        blnRet = False
 
         Try
 
@@ -1427,12 +1425,12 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
                 If rcvData.GetLength(0) > 0 Then
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1445,7 +1443,7 @@ Partial Public Module mdlMain
 #Region " ドアロックカードＩＤ設定 "
 
     Public Function UpdIdmInfo(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pdtUpload() As gt_Upload) As Boolean
-        Dim rsct As Boolean
+        Dim blnRet As Boolean
         Dim i As Integer
         Dim j As Integer
         Dim SendData(20) As Byte '送信データ
@@ -1455,7 +1453,7 @@ Partial Public Module mdlMain
 
         i = 0
         j = 0
-        rsct = True
+        blnRet = True
 
         Try
             'カード内情報初期化
@@ -1531,7 +1529,7 @@ Partial Public Module mdlMain
                 pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
 
                 If rcvData_a.GetLength(0) = 0 Then
-                    rsct = False
+                    blnRet = False
                     Exit For
                 Else
                     g_frmMain.prgBar.Value = Fix(i / pdtUpload.Length * 100)
@@ -1558,15 +1556,15 @@ Partial Public Module mdlMain
                 Dim rcvData_Last(pSerialPort.BytesToRead - 1) As Byte
                 pSerialPort.Read(rcvData_Last, 0, rcvData_Last.GetLength(0))
                 If rcvData_Last.GetLength(0) = 0 Then
-                    rsct = False
+                    blnRet = False
                 Else
 
-                    rsct = True
+                    blnRet = True
                     Exit For
                 End If
             Next
 
-            Return rsct
+            Return blnRet
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1610,7 +1608,6 @@ Partial Public Module mdlMain
 #Region " ＤＬＩＤ作成 "
     Public Function GetEditDlId(ByVal pstrDlId() As String) As String
         Dim i As Integer
-        Dim rtn As String = ""
         Dim tmp As String = ""
 
         i = 0
@@ -1618,9 +1615,7 @@ Partial Public Module mdlMain
         Try
             tmp = CInt(pstrDlId(0)) * 256 + CInt(pstrDlId(1))
 
-            rtn = tmp.PadLeft(4, "0"c)
-
-            Return rtn
+            Return tmp.PadLeft(4, "0"c)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.ToString, "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1865,10 +1860,10 @@ Partial Public Module mdlMain
             'FileStreamの作成
             Dim desFileStream As New System.IO.FileStream(destFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
 
-            Dim decryptor As ICryptoTransform = rijn.CreateEncryptor()
+            Dim encryptor As ICryptoTransform = rijn.CreateEncryptor()
 
             'Streamの作成
-            Dim encStream As New CryptoStream(desFileStream, decryptor, CryptoStreamMode.Write)
+            Dim encStream As New CryptoStream(desFileStream, encryptor, CryptoStreamMode.Write)
 
             'ファイルをEncryptしつつ書き込む
             Dim srcFileStream As New FileStream(sourceFile, FileMode.Open, FileAccess.Read)
@@ -1883,7 +1878,7 @@ Partial Public Module mdlMain
 
             '閉じる
             encStream.Close()
-            decryptor.Dispose()
+            encryptor.Dispose()
             desFileStream.Close()
 
         Catch ex As Exception
