@@ -144,19 +144,19 @@ Namespace Global.FarPoint.Win.Spread
                             If sb.Length > 0 Then parts(section).Add(New KeyValuePair(Of String, Boolean)(sb.ToString(), isBold))
                             sb.Clear()
                         End Sub
-            Dim i2 = 0
-            While i2 < s.Length
-                Dim rest = s.Substring(i2)
+            Dim pos = 0
+            While pos < s.Length
+                Dim rest = s.Substring(pos)
                 If rest.StartsWith("/fb1") OrElse rest.StartsWith("/fb0") Then
-                    flush() : isBold = rest(3) = "1"c : i2 += 4
+                    flush() : isBold = rest(3) = "1"c : pos += 4
                 ElseIf rest.StartsWith("/pc") Then
-                    sb.Append(mPageCount) : i2 += 3
+                    sb.Append(mPageCount) : pos += 3
                 ElseIf rest.StartsWith("/p") Then
-                    sb.Append(mPage) : i2 += 2
+                    sb.Append(mPage) : pos += 2
                 ElseIf rest.StartsWith("/l") OrElse rest.StartsWith("/c") OrElse rest.StartsWith("/r") Then
-                    flush() : section = "lcr".IndexOf(rest(1)) : i2 += 2
+                    flush() : section = "lcr".IndexOf(rest(1)) : pos += 2
                 Else
-                    sb.Append(s(i2)) : i2 += 1
+                    sb.Append(s(pos)) : pos += 1
                 End If
             End While
             flush()

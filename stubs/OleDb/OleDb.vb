@@ -58,7 +58,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Function BeginTransaction() As OleDbTransaction
-            Return New OleDbTransaction(Open_().BeginTransaction())
+            Return New OleDbTransaction(RequireOpen().BeginTransaction())
         End Function
 
         ''' <summary>Only the "Columns" collection restricted by table name (the third value) is asked for.
@@ -70,7 +70,7 @@ Namespace Global.System.Data.OleDb
             dt.Columns.Add("ORDINAL_POSITION", GetType(Long))
             dt.Columns.Add("CHARACTER_OCTET_LENGTH", GetType(Long))
             Dim strTable As String = restrictionValues(2)
-            Using cmd As SqliteCommand = Open_().CreateCommand()
+            Using cmd As SqliteCommand = RequireOpen().CreateCommand()
                 cmd.CommandText = "SELECT name, type, cid FROM pragma_table_info(@table)"
                 cmd.Parameters.Add(New SqliteParameter("@table", strTable))
                 Using rd As SqliteDataReader = cmd.ExecuteReader()
@@ -83,7 +83,7 @@ Namespace Global.System.Data.OleDb
             Return dt
         End Function
 
-        Friend Function Open_() As SqliteConnection
+        Friend Function RequireOpen() As SqliteConnection
             If Sqlite Is Nothing Then Throw New InvalidOperationException("The connection is not open.")
             Return Sqlite
         End Function
@@ -132,7 +132,7 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Friend Function Prepare() As SqliteCommand
-            Dim cmd As SqliteCommand = mConnection.Open_().CreateCommand()
+            Dim cmd As SqliteCommand = mConnection.RequireOpen().CreateCommand()
             cmd.CommandText = JetSql.Translate(CommandText)
             cmd.CommandTimeout = CommandTimeout
             If mTransaction IsNot Nothing Then cmd.Transaction = mTransaction.Inner

@@ -24,7 +24,7 @@ static int is_pty(int fd)
     return major(st.st_rdev) >= 136 && major(st.st_rdev) <= 143; /* Unix98 pty slaves */
 }
 
-static int (*real)(int, unsigned long, void *);
+static int (*real_ioctl)(int, unsigned long, void *);
 
 int ioctl(int fd, unsigned long req, ...)
 {
@@ -32,7 +32,7 @@ int ioctl(int fd, unsigned long req, ...)
     va_start(ap, req);
     void *arg = va_arg(ap, void *);
     va_end(ap);
-    if (!real) real = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
+    if (!real_ioctl) real_ioctl = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
     if ((req == TIOCMGET || req == TIOCMSET || req == TIOCMBIS || req == TIOCMBIC) && is_pty(fd)) {
         int *v = arg;
         switch (req) {
@@ -43,7 +43,7 @@ int ioctl(int fd, unsigned long req, ...)
         }
         return 0;
     }
-    return real(fd, req, arg);
+    return real_ioctl(fd, req, arg);
 }
 
 int poll(struct pollfd *fds, nfds_t n, int timeout)
@@ -51,9 +51,9 @@ int poll(struct pollfd *fds, nfds_t n, int timeout)
     static int (*real_poll)(struct pollfd *, nfds_t, int);
     int avail = 0;
     if (!real_poll) real_poll = (int (*)(struct pollfd *, nfds_t, int))dlsym(RTLD_NEXT, "poll");
-    if (!real) real = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
+    if (!real_ioctl) real_ioctl = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
     if (n == 1 && timeout < 0 && (fds[0].events & POLLIN) && is_pty(fds[0].fd)
-        && real(fds[0].fd, FIONREAD, &avail) == 0 && avail == 0) {
+        && real_ioctl(fds[0].fd, FIONREAD, &avail) == 0 && avail == 0) {
         fds[0].revents = POLLIN;
         return 1;
     }
