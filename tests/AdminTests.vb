@@ -1,4 +1,4 @@
-' Jobs 30-32: administrator users, database backup and restore.
+' Administrator users, database backup and restore.
 Public Class AdminTests
 
     Private Shared Function User(id As String) As String
@@ -100,7 +100,7 @@ Public Class AdminTests
         Try
             Ui.LoggedIn(Sub(m)
                             m.tlsMenuFunc06.PerformClick()
-                            ' job 31: back up into a chosen folder
+                            ' back up into a chosen folder
                             Ui.FileAnswer(dir)
                             m.btnFolderOpen1.PerformClick()
                             Assert.Equal(dir, m.txtDataBackup.Text)
@@ -112,7 +112,7 @@ Public Class AdminTests
                             ' the program keeps working on its own database
                             Assert.True(InsertQTDL("44", "後で追加", ""))
 
-                            ' job 32: restore it; the lock added after the backup is gone
+                            ' restore it; the lock added after the backup is gone
                             Ui.FileAnswer(files(0))
                             m.btnFolderOpen2.PerformClick()
                             Assert.Equal(files(0), m.txtDataRestore.Text)

@@ -1,4 +1,4 @@
-' The rules the jobs rest on, through mdlDataBase's and mdlMain's own functions on a fresh copy of the shipped
+' The rules the program rests on, through mdlDataBase's and mdlMain's own functions on a fresh copy of the shipped
 ' database and INI file.
 Public Class DatabaseRuleTests
 

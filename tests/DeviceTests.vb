@@ -1,4 +1,4 @@
-' Jobs 6, 7, 10-16, 25, 26 and the device half of 22: the door lock (stubs/DoorLock on /dev/ttyUSB0) and the
+' The door lock (stubs/DoorLock on /dev/ttyUSB0) and the
 ' USB card reader, driven through frmMain's and frmUserEdit's own buttons. Run with tests/run.sh, which starts
 ' both. The lock keeps its state for the whole run, so each test starts from what it sets itself.
 Public Class DeviceTests
@@ -28,7 +28,7 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub Connect_shows_the_lock_a_new_ID_is_added_to_the_list_and_disconnect_records_the_time()
-        ' Job 10: a new ID (high and low byte both used) is written to the lock under a new name.
+        ' A new ID (high and low byte both used) is written to the lock under a new name.
         Ui.LoggedIn(Sub(m)
                         m.btnConn.PerformClick()
                         m.utbMain.SelectedTab = m.utbMain.Tabs(1)
@@ -48,7 +48,7 @@ Public Class DeviceTests
                         Assert.Equal("0300", m.numNewDLId.Text)
                         Assert.Equal("Door300", m.txtNewDLName.Text)
                     End Sub)
-        ' Job 6 on a fresh database, which knows only lock 0000; job 7.
+        ' Connecting on a fresh database, which knows only lock 0000, then disconnecting.
         Ui.LoggedIn(Sub(m)
                         m.btnConn.PerformClick()
                         Assert.Equal("接続完了。（/dev/ttyUSB0）", Ui.Shown.Last())
@@ -74,7 +74,7 @@ Public Class DeviceTests
         Ui.LoggedIn(Sub(m)
                         m.btnConn.PerformClick()
                         m.utbMain.SelectedTab = m.utbMain.Tabs(1)
-                        ' Job 14: master mode with its master password (digit 0 is coded 10 on the line).
+                        ' Master mode with its master password (digit 0 is coded 10 on the line).
                         m.utbUpdate.SelectedTab = m.utbUpdate.Tabs(4)
                         m.cmbNewMode.SelectedIndex = 1
                         m.txtNewMPwd2.Text = "1020"
@@ -82,7 +82,7 @@ Public Class DeviceTests
                         Assert.Equal({"2:マスターモード", "1020", "1020"}, {m.txtMode.Text, m.txtMPwd.Text, m.txtMPwd2.Text})
                         Assert.Equal("2", GetMode(m.SerialPort))
                         Assert.True(m.utbUpdate.Tabs(2).Visible)
-                        ' Jobs 12 and 13.
+                        ' The master and the user password.
                         m.utbUpdate.SelectedTab = m.utbUpdate.Tabs(2)
                         m.txtNewMPwd.Text = "908070"
                         Click(m.btnMpwdUpdate, "Yes")
@@ -91,7 +91,7 @@ Public Class DeviceTests
                         Click(m.btnUpwdUpdate, "Yes")
                         Assert.Equal({"908070", "4050"}, {GetMastPass(m.SerialPort), GetUserPass(m.SerialPort)})
                         Assert.Equal({"908070", "4050"}, {m.txtMPwd.Text, m.txtUPwd.Text})
-                        ' Job 11: by hand, then from the PC clock, which the box follows while ticked.
+                        ' The clock: by hand, then from the PC clock, which the box follows while ticked.
                         m.utbUpdate.SelectedTab = m.utbUpdate.Tabs(1)
                         m.datNewDate.Text = "2030/01/02 03:04:05"
                         Click(m.btnDateUpdate, "Yes")
@@ -103,13 +103,13 @@ Public Class DeviceTests
                         Click(m.btnDateUpdate, "Yes")
                         m.chkPCTime.Checked = False
                         Assert.InRange(CDate(GetDate(m.SerialPort)), Now.AddSeconds(-5), Now.AddSeconds(5))
-                        ' Job 15: back to a new lock's settings.
+                        ' Back to a new lock's settings.
                         m.utbUpdate.SelectedTab = m.utbUpdate.Tabs(5)
                         Click(m.btnInitial, "Yes")
                         Assert.Equal({"1:ユーザーモード", "5678", "1234"}, {m.txtMode.Text, m.txtMPwd.Text, m.txtUPwd.Text})
                         Assert.False(m.utbUpdate.Tabs(2).Visible)
                         Assert.Equal({"1", "5678", "1234"}, {GetMode(m.SerialPort), GetMastPass(m.SerialPort), GetUserPass(m.SerialPort)})
-                        ' Job 16: A5 + mode and A6 + table become their own event numbers.
+                        ' A5 + mode and A6 + table become their own event numbers.
                         m.utbMain.SelectedTab = m.utbMain.Tabs(2)
                         m.btnRefDL.PerformClick()
                         Assert.Equal({"ドアロック初期化|163", "マスターモードに変更|169", "管理者パスワード変更|171", "管理者パスワード変更|171",
@@ -133,7 +133,7 @@ Public Class DeviceTests
                         Next
                         m.btnConn.PerformClick()
                         m.utbMain.SelectedTab = m.utbMain.Tabs(3)
-                        ' Job 22: the USB reader, then a card touched on the connected lock, fill the key box.
+                        ' The USB reader, then a card touched on the connected lock, fill the key box.
                         Dim err As Exception = Nothing
                         Ui.OnForm(Of frmUserEdit)(Sub(f)
                                                       Try
@@ -167,19 +167,19 @@ Public Class DeviceTests
                             m.spdDb.ActiveSheet.Cells(r, 0).Value = True
                         Next
                         Click(m.btnListUp, "Yes")
-                        ' Job 25: the checked keys of the edit list go to the lock.
+                        ' The checked keys of the edit list go to the lock.
                         For r = 0 To m.spdEditList.ActiveSheet.RowCount - 1
                             m.spdEditList.ActiveSheet.Cells(r, 0).Value = True
                         Next
                         Click(m.btnDBSend, "Yes")
                         Assert.Equal("ドアロックへの登録が完了しました。", Ui.Shown.Last())
-                        ' Job 26: the lock's table replaces the edit list: kind (0 user, 1 M card), number, key.
+                        ' The lock's table replaces the edit list: kind (0 user, 1 M card), number, key.
                         m.spdEditList.ActiveSheet.RowCount = 0          ' so that only what the download loads shows
                         Click(m.btnDlDL, "Yes")
                         Dim s = m.spdEditList.ActiveSheet
                         Assert.Equal({"0|5|" & A, "1|6|" & B, "1|7|" & C},
                                      Enumerable.Range(0, s.RowCount).Select(Function(r) s.Cells(r, 2).Value & "|" & s.Cells(r, 3).Text & "|" & s.Cells(r, 4).Text).OrderBy(Function(x) x))
-                        ' Job 16: cards used on the lock while the PC is away show in the history read later.
+                        ' Cards used on the lock while the PC is away show in the history read later.
                         m.btnDisconn.PerformClick()
                         Dev("touch", C)
                         Dev("touch", A)

@@ -1,4 +1,4 @@
-' Jobs 17-20: the history tab (search and clear, .rireki save and load, .xls/.csv export, print).
+' The history tab (search and clear, .rireki save and load, .xls/.csv export, print).
 Public Class HistoryTests
 
     Private Shared Sub AddRecord(dlId As String, recDate As String, eventNo As String, keyId As String, userNm As String)
@@ -94,7 +94,7 @@ Public Class HistoryTests
 
     <Fact>
     Public Sub Rireki_file_is_saved_encrypted_and_loaded_back_into_the_database()
-        Dim dir = JobFiles.Scratch()
+        Dim dir = TestFiles.Scratch()
         Ui.LoggedIn(Sub(m)
                         ShowToday(m)
                         Dim shown = Enumerable.Range(0, 3).Select(Function(r) Row(m, r)).ToList()
@@ -124,7 +124,7 @@ Public Class HistoryTests
 
     <Fact>
     Public Sub History_exports_as_xls_and_csv_only()
-        Dim dir = JobFiles.Scratch()
+        Dim dir = TestFiles.Scratch()
         Ui.LoggedIn(Sub(m)
                         m.tlsMenuFunc03.PerformClick()
                         m.btnRefExcel.PerformClick()
@@ -156,7 +156,7 @@ Public Class HistoryTests
     Public Sub History_list_prints()
         Ui.LoggedIn(Sub(m)
                         ShowToday(m)
-                        Dim text = JobFiles.Print(m.btnPrint)
+                        Dim text = TestFiles.Print(m.btnPrint)
                         Assert.Contains("履歴一覧", text)
                         Assert.Contains("1／1", text)
                         Assert.Contains("0123456789ABCDEF", text)
@@ -165,11 +165,11 @@ Public Class HistoryTests
     End Sub
 End Class
 
-''' <summary>Files for the file and print jobs: a scratch folder, and a print through the dialogs.</summary>
-Friend Module JobFiles
+''' <summary>Files for the file and print tests: a scratch folder, and a print through the dialogs.</summary>
+Friend Module TestFiles
     ''' <summary>A new empty folder (path ends in "/").</summary>
     Function Scratch() As String
-        Dim d = Path.Combine(Path.GetTempPath(), "jobfiles-" & Guid.NewGuid().ToString("N")) & "/"
+        Dim d = Path.Combine(Path.GetTempPath(), "testfiles-" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(d)
         Return d
     End Function

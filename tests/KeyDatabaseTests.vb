@@ -1,4 +1,4 @@
-' Jobs 21-24: the key database tab (search, sort, register/edit, delete) and the edit list.
+' The key database tab (search, sort, register/edit, delete) and the edit list.
 Imports System.Reflection
 
 Public Class KeyDatabaseTests

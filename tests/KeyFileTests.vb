@@ -1,4 +1,4 @@
-' Jobs 27-29: the key database and the edit list saved and loaded as files, exported and printed.
+' The key database and the edit list saved and loaded as files, exported and printed.
 Public Class KeyFileTests
 
     Private Shared Sub AddKey(keyId As String, name As String, rank As String, ctrlNo As String, remarks As String)
@@ -27,7 +27,7 @@ Public Class KeyFileTests
 
     <Fact>
     Public Sub Key_database_and_edit_list_are_saved_and_loaded_as_encrypted_files()
-        Dim dir = JobFiles.Scratch()
+        Dim dir = TestFiles.Scratch()
         Ui.LoggedIn(Sub(m)
                         ShowKeys(m)
                         For Each b In {m.btnExpData, m.btnExpList}
@@ -73,7 +73,7 @@ Public Class KeyFileTests
 
     <Fact>
     Public Sub Checked_keys_and_edit_list_export_as_xls_and_csv_only()
-        Dim dir = JobFiles.Scratch()
+        Dim dir = TestFiles.Scratch()
         Dim sjis = Text.Encoding.GetEncoding("Shift_JIS")
         Ui.LoggedIn(Sub(m)
                         ShowKeys(m)
@@ -112,11 +112,11 @@ Public Class KeyFileTests
                         ShowKeys(m)
                         m.spdDb.ActiveSheet.Cells(1, 0).Value = True
                         m.spdEditList.ActiveSheet.Cells(1, 0).Value = True
-                        Dim text = JobFiles.Print(m.btnPrintDb)
+                        Dim text = TestFiles.Print(m.btnPrintDb)
                         Assert.Contains("データベース", text)
                         Assert.Contains("0000000000000002", text)
                         Assert.DoesNotContain("0000000000000001", text)
-                        text = JobFiles.Print(m.btnPrintEditList)
+                        text = TestFiles.Print(m.btnPrintEditList)
                         Assert.Contains("編集リスト", text)
                         Assert.Contains("ユーザーカード", text)
                         Assert.Contains("0000000000000001", text)

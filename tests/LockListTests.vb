@@ -1,4 +1,4 @@
-' Jobs 8 and 9: the lock list on the lock selection tab, without a connected lock.
+' The lock list on the lock selection tab, without a connected lock.
 Public Class LockListTests
 
     Private Shared Function Names() As String

@@ -1,4 +1,4 @@
-' Jobs 1-3: start (mdlMain.Main), the terms of use and the login, through the program's own forms.
+' Start (mdlMain.Main), the terms of use and the login, through the program's own forms.
 Public Class LoginTests
 
     ''' <summary>Runs mdlMain.Main as the program starts: on a thread of its own, whose message loops are its

@@ -1,4 +1,4 @@
-' Jobs 4 and 5: the main window after login, and the operation manual.
+' The main window after login, and the operation manual.
 Public Class MainWindowTests
 
     ''' <summary>Logs in through frmLogin and runs act on the main window; act ends the window itself.</summary>
@@ -87,7 +87,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Manual_menu_opens_the_manual_beside_the_program()
         ' A logging xdg-open, first on the PATH, stands in for the desktop's opener.
-        Dim bin = JobFiles.Scratch()
+        Dim bin = TestFiles.Scratch()
         Dim log = bin & "opened"
         Dim manual = Ui.Dir & "doc/管理用ソフト操作マニュアル.pdf"
         Dim keep = File.ReadAllBytes(manual)
