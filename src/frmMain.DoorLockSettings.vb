@@ -17,10 +17,8 @@ Partial Public Class frmMain
         Dim intRow As Integer = spdDLList.ActiveSheet.ActiveRowIndex
         'アクティブになっているRowのインデックスを取得する（0から始まります）
 
-        Dim dt As New DataTable
 
         Try
-            Dim blnAuthOK As Boolean = False
             Dim strMessageInfo() As String
             'エラーメッセージの内容
             With spdDLList.ActiveSheet

@@ -340,7 +340,6 @@ Partial Public Class frmMain
         Dim ofdRireki As New OpenFileDialog
         Dim strPath As String = ""
         Dim strExcelPath As String = ""
-        Dim strSheetNm As String = ""
         Dim blnCommit As Boolean
         Dim lngReg As Integer = 0
         Dim lngColCnt As Integer = 0
@@ -530,7 +529,6 @@ Partial Public Class frmMain
     Private Sub btnRefRireki_Click(sender As Object, e As EventArgs) Handles btnRefRireki.Click
 
         Dim sfdRireki As New SaveFileDialog
-        Dim strPath As String = ""
         Dim strExcelPath As String = ""
 
         Try

@@ -11,7 +11,6 @@ Partial Public Class frmMain
         Dim SaveDialog As New SaveFileDialog
         Dim SaveFileName As String
         Dim ExtensionName As String = ""
-        Dim Value As String = ""
         Dim I As Integer
         ExtensionName = ""
 
@@ -260,15 +259,6 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ProcSearch()
-        '検索データ格納変数
-        Dim mFlg_Finded As Boolean = False    '見付かった場合
-        Dim mCount_Pos As Integer       '最新データの位置
-        Dim mQTRENNO As String = ""     '最新データの連番
-        Dim mQTCODE As String = "0"        '最新データのQTコード
-        Dim mCount_Rec As Integer = 0    'データの件数
-
-        Dim mDT_Rireki As New DataTable 'データテーブル
-
         Try
             'カーソルをビジー状態にする
             Me.Cursor = Cursors.WaitCursor
@@ -400,7 +390,6 @@ Partial Public Class frmMain
 
         Dim SaveDialog As New SaveFileDialog
         Dim SaveFileName As String
-        Dim Value As String = ""
 
         Try
 
@@ -477,17 +466,13 @@ Partial Public Class frmMain
 
     Private Sub btnOpenData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenData.Click
         Dim mOpenDialog As New OpenFileDialog()
-        Dim mFlg_Change As Boolean = False
 
         Dim mIntLoopNo As Integer = 0
-        Dim mIntLoopNo2 As Integer = 0
         Dim mIntLoopNo3 As Integer = 0
-        Dim mCurrentRow As Integer
         Dim intBeforeColumnCount As Integer
         Dim mSkin As SheetSkin
         Dim mFileName As String = ""
         Dim mDecryptFilePath As String = ""
-        Dim mWk As String = ""
 
         ' Captured before the dialog so the import can give the scratch sheet the same number of
         ' columns as the database list.
@@ -662,7 +647,6 @@ Partial Public Class frmMain
         Dim SaveDialog As New SaveFileDialog
         Dim SaveFileName As String
         Dim mExtensionName As String = ""
-        Dim Value As String = ""
 
         Try
 

@@ -222,7 +222,6 @@ Partial Public Class frmMain
 
     Private Sub initTabs0()
 
-        Dim userLevel As Integer = 0
 
         'テキストボックスの初期化
         txtInfo01.Text = ""

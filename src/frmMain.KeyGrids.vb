@@ -200,11 +200,6 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub ShowFrmUserEdit_Upd(ByVal strKey As String)
 
-        Dim intRetRow As Integer = 0
-        Dim intRetCol As Integer = 0
-
-        Dim dtReadWork As DataTable = New DataTable
-
         Try
 
             ' The flag is cleared before the dialog opens, so the lists reload only when this

@@ -77,9 +77,6 @@ Partial Public Class frmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub initTabs3()
-        Dim dtDb As New DataTable
-        Dim rowidx As Integer = 0
-        Dim WK_COND As String = ""
         'バックアップデータダウンロード
         Me.btnDBSend.Enabled = False
         Me.btnDlDL.Enabled = False
@@ -290,7 +287,6 @@ Partial Public Class frmMain
 
     Private Sub btnConn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConn.Click, tlsMenuConn.Click
 
-        Dim strVer As String = ""
 
         Try
 
@@ -486,14 +482,6 @@ Partial Public Class frmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ConnectInitTabs3()
-
-        Dim intTerm As Integer = 0
-
-        ''初期表示時に取得するドアロック選択TAB999で選択中のドアロックIDのデータ
-        Dim STRID As String = Me.txtInfo01.Text
-        '履歴DB検索時に使用する日付データ
-        Dim STARTDATE As String = ""
-        Dim ENDDATE As String = ""
 
         'バックアップデータダウンロード
         Me.btnDBSend.Enabled = True

@@ -24,7 +24,6 @@ Partial Public Class frmMain
 
         Dim arrUpload As gt_Upload() = Nothing
         Dim ljCnt As Integer = 0
-        Dim lngCnt2 As Integer = 0
         Dim ljRow As Integer = 0
         Dim ljRow2 As Integer = 0
         Dim blnChk As Boolean = False
@@ -235,7 +234,6 @@ Partial Public Class frmMain
     ''' -----------------------------------------------------------------------------
     Private Function SaveDBEditList(ByVal intRow As Integer) As Boolean
 
-        Dim intCnt As Integer = 0
 
         '入力情報がない場合は処理終了
         If spdEditList.ActiveSheet.RowCount = 0 Then

@@ -61,11 +61,6 @@ Partial Public Class frmMain
     ' フォームメンバ変数
     ' ====================
     Dim frmUserEditWrok As frmUserEdit                               ' ユーザー編集画面
-    ''' <summary>
-    ''' This array is declared without bounds, so it is Nothing until assigned or ReDim'd. Check for
-    ''' Nothing, or assign it first, before reading its length or elements.
-    ''' </summary>
-    Dim l_strChkKeyID() As String
 
     '----------------------------------------------------------------------------------
     '   ＤＢスプレッドから他の画面へ移動する場合または画面を閉じる場合、

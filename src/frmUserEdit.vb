@@ -4,7 +4,6 @@ Imports FarPoint.Win.Spread
 Public Class frmUserEdit
     Public l_Image As Image
     Public l_FilePath As String = ""
-    Private l_KeyWork As String = ""
 
     '****************************************************************************
     '*　処理内容　：フォームのClosedイベント
@@ -64,7 +63,6 @@ Public Class frmUserEdit
     End Sub
 
     Private Sub InitDisp()
-        Dim i As Integer = 0
 
         txtName.Text = ""
         txtIDm.Text = ""
@@ -136,7 +134,6 @@ Public Class frmUserEdit
     '*
     '****************************************************************************
     Private Sub btnPro_1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPro_1.Click
-        Dim i As Integer = 0
 
         Dim dt As New DataTable
         Dim strCtrlNo As String = ""
@@ -423,8 +420,6 @@ Public Class frmUserEdit
 
     Public Sub ProcUserCheck(ByVal strKeyId As String)
         Dim dt As New DataTable
-        Dim strResult As String = ""
-        Dim i As Integer = 0
         Dim strImg As String = ""
         Dim strImgTemp As String = ""
 

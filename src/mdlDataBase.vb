@@ -1001,7 +1001,6 @@ Module mdlDataBase
 
         Dim dt As New DataTable
 
-        Dim strQuery As String = ""
         Dim strUserNm As String = ""
 
         dt = GetQTREGISTERKEY(pstrKeyId)
@@ -1114,7 +1113,6 @@ Module mdlDataBase
 
         Dim dt As New DataTable
 
-        Dim strQuery As String = ""
         Dim blnRet As Boolean = False
 
         dt = GetQTREGISTERKEY(pstrKeyId)
@@ -1138,7 +1136,6 @@ Module mdlDataBase
 
         Dim dt As New DataTable
 
-        Dim strQuery As String = ""
         Dim strCtrlNo As String = ""
 
         dt = GetQTREGISTERKEY(pstrKeyId)
@@ -1323,7 +1320,6 @@ Module mdlDataBase
         Dim dt As New DataTable
 
         Dim strQuery As String = ""
-        Dim blnRet As Boolean = False
 
         strQuery = SQL_SELECT_QTEVENTRECORD
         strQuery &= " WHERE DL_ID = ?"
@@ -1339,7 +1335,6 @@ Module mdlDataBase
     ''' </summary>
     Public Function UpdateUserNmSize() As Boolean
 
-        Dim dt As New DataTable
         Dim dt2 As New DataTable
 
         Dim strOctetLength As String

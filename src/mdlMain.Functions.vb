@@ -98,7 +98,6 @@ Partial Public Module mdlMain
     ''' <param name="strVal">設定値(string)</param>
     ''' <remarks></remarks>
     Public Sub IniFileWrite(ByVal strKey As String, ByVal strVal As String)
-        Dim strData As String = ""
         Dim strFile As String = ""
         Try
             'INIファイル書き込み
@@ -137,7 +136,6 @@ Partial Public Module mdlMain
 #Region " メイン "
 
     Public Sub Main()
-        Dim strMessageNm As String = ""
         '** 二重起動チェック
         Dim strProcNm As String = ""
         strProcNm = Process.GetCurrentProcess.ProcessName
@@ -146,7 +144,6 @@ Partial Public Module mdlMain
             End     'アプリケーション終了
         End If
 
-        Dim ret As Integer
 
         Dim strMdbPath As String = My.Application.Info.DirectoryPath & g_MdbFileName
 
@@ -205,7 +202,6 @@ Partial Public Module mdlMain
     Public Function ConnectInterLock(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pPortNm() As String) As Boolean
         Dim i As Integer
         Dim j As Integer
-        Dim strMsg As String = ""
 
         Dim strDlId As String
 
@@ -329,7 +325,6 @@ Partial Public Module mdlMain
         Dim i As Integer
         Dim arrData() As String
         Dim strDLID As String
-        Dim strMsg As String = ""
         Dim rcvData() As Byte
         Dim SendData(4) As Byte '送信データ
 
@@ -755,8 +750,6 @@ Partial Public Module mdlMain
 
         Dim i As Integer
         Dim pRecCnt As Integer
-        Dim KeyIdArry() As String
-        Dim strData As String = ""
         Dim SendData(4) As Byte '送信データ
         Dim strEvent_no As String = ""
         i = 0
@@ -958,7 +951,6 @@ Partial Public Module mdlMain
     Public Sub GetDownloadInfo(ByVal pSerialPort As System.IO.Ports.SerialPort)
         Dim strData As String = ""
         Dim SendData(4) As Byte '送信データ
-        Dim Idy As String = ""
         Dim pRecCnt As Integer
         Dim i As Integer
         Dim j As Integer
@@ -987,7 +979,6 @@ Partial Public Module mdlMain
             'ドアロックからの受信データを受信バッファーから読み出し
             System.Threading.Thread.Sleep(INT_RIREKI_KIJYUN)
 
-            Dim line As String = ""
             Dim rcvData_a(pSerialPort.BytesToRead - 1) As Byte
             pSerialPort.Read(rcvData_a, 0, rcvData_a.GetLength(0))
 
@@ -1194,7 +1185,6 @@ Partial Public Module mdlMain
         Dim blnRet As Boolean
 
         Dim pDate As String = CDate(pstrTime).ToString("yyyyMMddHHmmss")
-        Dim PassData As String = ""
 
         Dim i As Integer
         Dim SendData(10) As Byte '送信データ
@@ -1249,7 +1239,6 @@ Partial Public Module mdlMain
     Public Function UpdMastPass(ByVal pSerialPort As System.IO.Ports.SerialPort, ByVal pstrMastPass As String) As Boolean
         Dim blnRet As Boolean
 
-        Dim PassData As String = ""
         Dim i As Integer
         Dim j As Integer
 
@@ -1321,7 +1310,6 @@ Partial Public Module mdlMain
 
         Dim blnRet As Boolean
 
-        Dim PassData As String = ""
         Dim i As Integer
         Dim j As Integer
 
@@ -1394,7 +1382,6 @@ Partial Public Module mdlMain
 
         Dim blnRet As Boolean
         Dim i As Integer
-        Dim strMod As String = ""
         Dim SendData(5) As Byte '送信データ
 
         i = 0
@@ -1447,7 +1434,6 @@ Partial Public Module mdlMain
         Dim i As Integer
         Dim j As Integer
         Dim SendData(20) As Byte '送信データ
-        Dim strData As String = ""
 
         Dim SendData_end(4) As Byte '送信データ
 
@@ -1469,7 +1455,6 @@ Partial Public Module mdlMain
             'ドアロックからの受信データを受信バッファーから読み出し
             System.Threading.Thread.Sleep(INT_RIREKI_KIJYUN)
 
-            Dim line As String = ""
             Dim rcvData(pSerialPort.BytesToRead - 1) As Byte
             pSerialPort.Read(rcvData, 0, rcvData.GetLength(0))
 
@@ -1630,9 +1615,7 @@ Partial Public Module mdlMain
 
     Public Function UpdEditDlId(ByVal pstrDlId As String) As String()
         Dim i As Integer
-        Dim rtn As String = ""
         Dim tmp As String = ""
-        Dim s_ax As String = ""
         Dim arrData(1) As String
 
         i = 0
@@ -1663,8 +1646,6 @@ Partial Public Module mdlMain
 #Region "  "
 
     Public Function EditPass(ByVal pstrValue As String, ByVal pstrKbn As String) As String
-        Dim rtn As String = ""
-        Dim i As Integer
 
         If pstrKbn = "0" Then
             If pstrValue = "0" Then
@@ -1714,10 +1695,8 @@ Partial Public Module mdlMain
     ''' <remarks></remarks>
     Public Function OutputMESSAGE(ByVal pintMsgSeq As Integer, ByVal ParamArray pstrParam() As String) As Integer
         Dim dbTbl As DataTable = New DataTable
-        Dim ret As Boolean = True
 
         Dim i As Integer = 0
-        Dim j As Integer = 0
         Dim jRet As Integer = 0
 
         Dim strMsg As String = ""
@@ -1781,7 +1760,6 @@ Partial Public Module mdlMain
     ''' <remarks></remarks>
     Public Function GetMESSAGE(ByVal pintMsgSeq As Integer, ByVal pstrParam() As String) As String
         Dim dbTbl As DataTable = New DataTable
-        Dim ret As Boolean = True
 
         Dim i As Integer = 0
 
@@ -1894,7 +1872,6 @@ Partial Public Module mdlMain
     Public Function DecryptFile(ByVal sourceFile As String, ByVal destFile As String) As Boolean
 
         Dim rijn As New RijndaelManaged()
-        Dim Result As Boolean = True
 
         rijn.Key = System.Text.Encoding.UTF8.GetBytes("ABCDEFGHIJKLMNOP")
         rijn.IV = System.Text.Encoding.UTF8.GetBytes("ABCDEFGHIJKLMNOP")
@@ -1974,7 +1951,6 @@ Partial Public Module mdlMain
 
 #Region " File として作成 "
     Public Function MakeDecryptFile(ByVal pstrFileName As String) As String
-        Dim fileInfo As System.IO.FileInfo
         Dim tmpFile As String = ""
 
         Try
