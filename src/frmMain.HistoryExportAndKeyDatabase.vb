@@ -361,8 +361,8 @@ Partial Public Class frmMain
                 Next i
                 ' With no checked row, the form opens for a new entry with the read button
                 ' enabled.
-                frmUserEditWrok = New frmUserEdit()
-                With frmUserEditWrok
+                frmUserEditWork = New frmUserEdit()
+                With frmUserEditWork
                     .Form_Load()
                     .btnRead.Enabled = True
                     .ShowDialog()

@@ -205,9 +205,9 @@ Partial Public Class frmMain
             ' The flag is cleared before the dialog opens, so the lists reload only when this
             ' dialog sets it.
             g_UserEditFlg = False
-            frmUserEditWrok = New frmUserEdit
+            frmUserEditWork = New frmUserEdit
 
-            With frmUserEditWrok
+            With frmUserEditWork
                 'Form_Loadでは使用不可項目は設定しないため、ここでコールする。
                 .Form_Load()
 

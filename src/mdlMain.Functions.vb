@@ -67,7 +67,6 @@ Partial Public Module mdlMain
     ''' <returns>読込み結果</returns>
     ''' <remarks></remarks>
     Public Function IniFileGet(ByVal strKey As String) As String
-        Dim lngLen As Integer
         Dim strData As String = ""
         Try
             'INIファイル読込み
@@ -77,7 +76,7 @@ Partial Public Module mdlMain
             End If
             If strData = "" Then
                 Beep()
-                lngLen = MessageBox.Show("「" & g_IniFileName & "」が設定されていません。", "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("「" & g_IniFileName & "」が設定されていません。", "quameNia　Access Control System", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End
             End If
             If strKey = "MDBPATH" Then
