@@ -1,6 +1,6 @@
-' The door lock (stubs/DoorLock on /dev/ttyUSB0) and the
-' USB card reader, driven through frmMain's and frmUserEdit's own buttons. Run with tests/run.sh, which starts
-' both. The lock keeps its state for the whole run, so each test starts from what it sets itself.
+' The door lock (stubs/DoorLock on /dev/ttyUSB0) and the USB card reader, driven through frmMain's and
+' frmUserEdit's own buttons. Run with tests/run.sh, which starts both. The lock keeps its state for the whole
+' run, so each test starts from what it sets itself.
 Public Class DeviceTests
 
     ''' <summary>devices.sh touch ID (a card held to the lock) or card ID|off (the USB reader).</summary>
